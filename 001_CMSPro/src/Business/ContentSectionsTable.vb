@@ -1,0 +1,41 @@
+Imports Microsoft.VisualBasic
+Imports System
+Imports System.Data.SqlClient
+Imports System.Runtime.Serialization
+Imports BaseClasses
+
+Namespace Business
+	<Serializable()> _
+	Public Class ContentSectionsTable
+		Inherits BaseContentSectionsTable
+		Implements ISerializable, ISingleton
+		''' <summary>
+		''' Single shared instance. The private constructor keeps other code from creating a second
+		''' one.
+		''' </summary>
+		Public Shared ReadOnly Instance As New ContentSectionsTable()
+		
+		''' <summary>
+		''' Serializes a helper type in place of the table's state.
+		''' </summary>
+		Protected Overridable Overloads Sub GetObjectData(ByVal info As SerializationInfo, ByVal context As StreamingContext) Implements ISerializable.GetObjectData
+			info.SetType(GetType(ContentSectionsTable_SerializationHelper))
+		End Sub	
+
+        ''' <summary>
+        ''' On deserialization, the helper resolves to the existing Instance instead of building a
+        ''' second table object.
+        ''' </summary>
+        <Serializable()> _
+		Private Class ContentSectionsTable_SerializationHelper
+			Implements IObjectReference
+			Public Function GetRealObject(ByVal context As StreamingContext) As Object Implements IObjectReference.GetRealObject
+				Return ContentSectionsTable.Instance
+			End Function
+		End Class	
+
+		Private Sub New()
+			MyBase.New()
+		End Sub
+	End Class
+End Namespace

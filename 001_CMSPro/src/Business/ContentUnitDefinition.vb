@@ -1,0 +1,33 @@
+Namespace Business
+
+    ''' <summary>
+    ''' Describes the ContentUnit table, not the table that ContentUnitDefinitionID points to.
+    ''' GetXMLString always returns this one shared string.
+    ''' </summary>
+    Public Class ContentUnitDefinition
+
+#Region "XML Definition"
+
+        ''' <summary>
+        ''' ContentUnitID is an int identity key and read-only, so it is never supplied on insert.
+        ''' UnitLabel is an optional varchar of 50. ContentUnitDefinitionID is a required foreign
+        ''' key to ContentUnitDefinitionTable, shown by ContentUnitDescription. ContentType is a
+        ''' required int foreign key to ContentTypeID in ContentTypeTable, shown by its ContentType
+        ''' text. LineOrder is a required int. Concurrency uses a binary checksum, and the stored
+        ''' procedure prefix is pCMSProContentUnit. Inside the literal each "" is one quote
+        ''' character, so edits must double every quote to keep the XML well formed.
+        ''' </summary>
+        Private Shared _DefinitionString As String = "" & _
+           "<XMLDefinition Generator=""Iron Speed Designer"" Version=""5.2"" Type=""GENERIC""><ColumnDefinition><Column InternalName=""0"" Priority=""1"" ColumnNum=""0""><columnName>ContentUnitID</columnName><columnUIName>Content Unit</columnUIName><columnType>Number</columnType><columnDBType>int</columnDBType><columnLengthSet>10.0</columnLengthSet><columnDefault></columnDefault><columnDBDefault></columnDBDefault><columnIndex>Y</columnIndex><columnUnique>Y</columnUnique><columnFunction>notrim</columnFunction><columnDBFormat></columnDBFormat><columnPK>Y</columnPK><columnPermanent>N</columnPermanent><columnComputed>Y</columnComputed><columnIdentity>Y</columnIdentity><columnReadOnly>Y</columnReadOnly><columnRequired>N</columnRequired><columnNotNull>Y</columnNotNull><columnVisibleWidth>%ISD_DEFAULT%</columnVisibleWidth><columnTableAliasName></columnTableAliasName></Column><Column InternalName=""1"" Priority=""2"" ColumnNum=""1""><columnName>UnitLabel</columnName><columnUIName>Unit Label</columnUIName><columnType>String</columnType><columnDBType>varchar</columnDBType><columnLengthSet>50</columnLengthSet><columnDefault></columnDefault><columnDBDefault></columnDBDefault><columnIndex>N</columnIndex><columnUnique>N</columnUnique><columnFunction></columnFunction><columnDBFormat></columnDBFormat><columnPK>N</columnPK><columnPermanent>N</columnPermanent><columnComputed>N</columnComputed><columnIdentity>N</columnIdentity><columnReadOnly>N</columnReadOnly><columnRequired>N</columnRequired><columnNotNull>N</columnNotNull><columnVisibleWidth>%ISD_DEFAULT%</columnVisibleWidth><columnTableAliasName></columnTableAliasName></Column><Column InternalName=""2"" Priority=""3"" ColumnNum=""2""><columnName>ContentUnitDefinitionID</columnName><columnUIName>Content Unit Definition</columnUIName><columnType>Number</columnType><columnDBType>int</columnDBType><columnLengthSet>10.0</columnLengthSet><columnDefault></columnDefault><columnDBDefault></columnDBDefault><columnIndex>N</columnIndex><columnUnique>N</columnUnique><columnFunction>notrim</columnFunction><columnDBFormat></columnDBFormat><columnPK>N</columnPK><columnPermanent>N</columnPermanent><columnComputed>N</columnComputed><columnIdentity>N</columnIdentity><columnReadOnly>N</columnReadOnly><columnRequired>Y</columnRequired><columnNotNull>Y</columnNotNull><columnVisibleWidth>%ISD_DEFAULT%</columnVisibleWidth><columnTableAliasName></columnTableAliasName><foreignKey><columnFKName>FK_ContentUnit_ContentUnitDefinition</columnFKName><columnFKTable>CMSPro.Business.ContentUnitDefinitionTable, App_Code</columnFKTable><columnFKOwner>dbo</columnFKOwner><columnFKColumn>ContentUnitDefinitionID</columnFKColumn><columnFKColumnDisplay>ContentUnitDescription</columnFKColumnDisplay><foreignKeyType>Explicit</foreignKeyType></foreignKey></Column><Column InternalName=""3"" Priority=""4"" ColumnNum=""3""><columnName>ContentType</columnName><columnUIName Source=""User"">Content Type</columnUIName><columnType>Number</columnType><columnDBType>int</columnDBType><columnLengthSet>10.0</columnLengthSet><columnDefault></columnDefault><columnDBDefault Source=""User""></columnDBDefault><columnIndex>N</columnIndex><columnUnique>N</columnUnique><columnFunction></columnFunction><columnDBFormat></columnDBFormat><columnPK>N</columnPK><columnPermanent>N</columnPermanent><columnComputed Source=""User"">N</columnComputed><columnIdentity Source=""User"">N</columnIdentity><columnReadOnly Source=""User"">N</columnReadOnly><columnRequired>Y</columnRequired><columnNotNull>Y</columnNotNull><columnVisibleWidth>%ISD_DEFAULT%</columnVisibleWidth><columnTableAliasName></columnTableAliasName><foreignKey><columnFKName>FK_ContentUnit_ContentType</columnFKName><columnFKTable>CMSPro.Business.ContentTypeTable, App_Code</columnFKTable><columnFKOwner>dbo</columnFKOwner><columnFKColumn>ContentTypeID</columnFKColumn><columnFKColumnDisplay>ContentType</columnFKColumnDisplay><foreignKeyType>Explicit</foreignKeyType></foreignKey><columnCodeName></columnCodeName><InternalName>3</InternalName><columnTableClassName></columnTableClassName></Column><Column InternalName=""4"" Priority=""5"" ColumnNum=""4""><columnName>LineOrder</columnName><columnUIName>Line Order</columnUIName><columnType>Number</columnType><columnDBType>int</columnDBType><columnLengthSet>10.0</columnLengthSet><columnDefault></columnDefault><columnDBDefault></columnDBDefault><columnIndex>N</columnIndex><columnUnique>N</columnUnique><columnFunction></columnFunction><columnDBFormat></columnDBFormat><columnPK>N</columnPK><columnPermanent>N</columnPermanent><columnComputed>N</columnComputed><columnIdentity>N</columnIdentity><columnReadOnly>N</columnReadOnly><columnRequired>Y</columnRequired><columnNotNull>Y</columnNotNull><columnVisibleWidth>%ISD_DEFAULT%</columnVisibleWidth><columnTableAliasName></columnTableAliasName></Column></ColumnDefinition><TableName>ContentUnit</TableName><Version>1</Version><Owner>dbo</Owner><TableCodeName>ContentUnit</TableCodeName><TableAliasName>ContentUnit_</TableAliasName><ConnectionName>DatabaseCMSPro1</ConnectionName><canCreateRecords Source=""Database"">Y</canCreateRecords><canEditRecords Source=""Database"">Y</canEditRecords><canDeleteRecords Source=""Database"">Y</canDeleteRecords><canViewRecords Source=""Database"">Y</canViewRecords><ConcurrencyMethod>BinaryChecksum</ConcurrencyMethod><AppShortName>CMSPro</AppShortName><TableStoredProcPrefix>pCMSProContentUnit</TableStoredProcPrefix></XMLDefinition>" & _
+           ""
+
+#End Region
+
+        Public Shared Function GetXMLString() As String
+            Return _DefinitionString
+        End Function
+
+
+    End Class
+
+End Namespace

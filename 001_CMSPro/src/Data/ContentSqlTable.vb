@@ -1,0 +1,29 @@
+#Region "Imports statements"
+
+Option Strict On
+Imports System
+Imports System.Data.SqlClient
+Imports BaseClasses
+Imports BaseClasses.Data
+Imports BaseClasses.Data.SqlProvider
+Imports BaseClasses.Utils
+
+Imports CMSPro.Business
+
+#End Region
+
+Namespace Data
+	
+	''' <summary>
+	''' The ContentSqlTable class is a Sql table datasource object.
+	''' </summary>
+	Public Class ContentSqlTable
+		Inherits BaseContentSqlTable
+		
+		#Region "Constructors"
+		
+		#End Region
+
+	End Class
+	
+End Namespace

@@ -1,0 +1,8 @@
+Namespace UI.Pages
+
+  Partial Public Class ShowProjectsPage
+    Inherits CMSPro.Business.ShowProjectsPage
+
+  End Class
+
+End Namespace
