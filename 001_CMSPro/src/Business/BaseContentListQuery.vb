@@ -217,14 +217,14 @@ Namespace Business
 		
 		'=== GetRecord 
 
-		Public Shared Function GetRecord(ByVal where As String) As ContentListRecord
+		Public Overloads Shared Function GetRecord(ByVal where As String) As ContentListRecord
 
       Dim orderBy As BaseClasses.Data.OrderBy = Nothing
       
       Return GetRecord(where, orderBy)
 		End Function
 
-		Public Shared Function GetRecord(ByVal where As String, ByVal orderBy As BaseClasses.Data.OrderBy) As ContentListRecord
+		Public Overloads Shared Function GetRecord(ByVal where As String, ByVal orderBy As BaseClasses.Data.OrderBy) As ContentListRecord
 
 			' create the filter from the where string
 			Dim aFilter As BaseClasses.Data.SqlFilter = Nothing 

@@ -331,7 +331,7 @@ Namespace Business
 		''' <param name="where">A SQL WHERE clause.</param>
 		''' <returns>A single ContentRecord object, or null of none found.</returns>
 		''' <seealso cref="CMSPro.Business.ContentTable.GetRecords(String)"></seealso>
-		Public Shared Function GetRecord(ByVal where As String) As ContentRecord
+		Public Shared Overloads Function GetRecord(ByVal where As String) As ContentRecord
 
 			Dim orderBy As OrderBy = Nothing
 			Return GetRecord(where, orderBy)
@@ -347,7 +347,7 @@ Namespace Business
 		''' <param name="orderBy">An OrderBy object defining how to sort the output set.</param>
 		''' <returns>A single ContentRecord object, or null of none found.</returns>
 		''' <seealso cref="CMSPro.Business.ContentTable.GetRecords(String, OrderBy)"></seealso>
-		Public Shared Function GetRecord(ByVal where As String, ByVal orderBy As OrderBy) As ContentRecord
+		Public Shared Overloads Function GetRecord(ByVal where As String, ByVal orderBy As OrderBy) As ContentRecord
 
 			Dim filter As SqlFilter = Nothing
 			If (where IsNot Nothing) AndAlso (where.Trim() <> "") Then

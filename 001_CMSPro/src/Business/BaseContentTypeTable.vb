@@ -166,7 +166,7 @@ Public Class BaseContentTypeTable
 	''' <summary>
 	''' Static convenience method to get a record
 	''' </summary>
-	Public Shared Function GetRecord(ByVal [where] As String) As ContentTypeRecord
+	Public Shared Shadows Function GetRecord(ByVal [where] As String) As ContentTypeRecord
 		Dim orderBy As OrderBy = Nothing
 		Return GetRecord([where], orderBy)
 	End Function
@@ -174,7 +174,7 @@ Public Class BaseContentTypeTable
 	''' <summary>
 	''' Static convenience method to get a record
 	''' </summary>
-	Public Shared Function GetRecord(ByVal [where] As String, ByVal orderBy As OrderBy) As ContentTypeRecord
+	Public Shared Shadows Function GetRecord(ByVal [where] As String, ByVal orderBy As OrderBy) As ContentTypeRecord
 
 		Dim filter As SqlFilter = Nothing
 		If [where] IsNot Nothing AndAlso [where].Trim() <> "" Then

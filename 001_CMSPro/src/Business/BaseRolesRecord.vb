@@ -67,7 +67,7 @@ Namespace Business
         ' strongly-typed columnn accessor
 
         Public Function GetRoleIDValue() As ColumnValue
-            GetRoleIDValue = Me.GetValue(RolesTable.RoleIDColumn)
+            GetRoleIDValue = Me.GetValue(TableUtils.RoleIDColumn)
         End Function
 
 
@@ -76,12 +76,12 @@ Namespace Business
         '''</summary>
         Public Function GetRoleIDFieldValue() As Int32
 
-            GetRoleIDFieldValue = GetValue(RolesTable.RoleIDColumn).ToInt32()
+            GetRoleIDFieldValue = GetValue(TableUtils.RoleIDColumn).ToInt32()
 
         End Function
 
         Public Sub SetRoleIDFieldValue(ByVal val As ColumnValue)
-            SetValue(val, RolesTable.RoleIDColumn)
+            SetValue(val, TableUtils.RoleIDColumn)
         End Sub
 
         ''' <summary>
@@ -89,7 +89,7 @@ Namespace Business
         ''' the value in a ColumnValue unchanged.
         ''' </summary>
         Public Sub SetRoleIDFieldValue(ByVal val As String)
-            SetString(val, RolesTable.RoleIDColumn)
+            SetString(val, TableUtils.RoleIDColumn)
         End Sub
 
         ''' <summary>
@@ -98,17 +98,17 @@ Namespace Business
         ''' </summary>
         Public Sub SetRoleIDFieldValue(ByVal val As Double)
             Dim newColumnValue As ColumnValue = New ColumnValue(val)
-            SetValue(newColumnValue, RolesTable.RoleIDColumn)
+            SetValue(newColumnValue, TableUtils.RoleIDColumn)
         End Sub
 
         Public Sub SetRoleIDFieldValue(ByVal val As System.Decimal)
             Dim newColumnValue As ColumnValue = New ColumnValue(val)
-            SetValue(newColumnValue, RolesTable.RoleIDColumn)
+            SetValue(newColumnValue, TableUtils.RoleIDColumn)
         End Sub
 
         Public Sub SetRoleIDFieldValue(ByVal val As System.Int64)
             Dim newColumnValue As ColumnValue = New ColumnValue(val)
-            SetValue(newColumnValue, RolesTable.RoleIDColumn)
+            SetValue(newColumnValue, TableUtils.RoleIDColumn)
         End Sub
 
         ' strongly-typed getAccessor
@@ -123,7 +123,7 @@ Namespace Business
         ' strongly-typed columnn accessor
 
         Public Function GetRoleValue() As ColumnValue
-            GetRoleValue = Me.GetValue(RolesTable.RoleColumn)
+            GetRoleValue = Me.GetValue(TableUtils.RoleColumn)
         End Function
 
 
@@ -132,12 +132,12 @@ Namespace Business
         '''</summary>
         Public Function GetRoleFieldValue() As String
 
-            GetRoleFieldValue = GetValue(RolesTable.RoleColumn).ToString()
+            GetRoleFieldValue = GetValue(TableUtils.RoleColumn).ToString()
 
         End Function
 
         Public Sub SetRoleFieldValue(ByVal val As ColumnValue)
-            SetValue(val, RolesTable.RoleColumn)
+            SetValue(val, TableUtils.RoleColumn)
         End Sub
 
         ''' <summary>
@@ -146,7 +146,7 @@ Namespace Business
         ''' </summary>
         Public Sub SetRoleFieldValue(ByVal val As String)
             Dim newColumnValue As ColumnValue = New ColumnValue(val)
-            SetValue(newColumnValue, RolesTable.RoleColumn)
+            SetValue(newColumnValue, TableUtils.RoleColumn)
         End Sub
 
 #End Region
@@ -159,13 +159,13 @@ Namespace Business
         Public Property RoleID() As Int32
             Get
 
-                Return GetValue(RolesTable.RoleIDColumn).ToInt32()
+                Return GetValue(TableUtils.RoleIDColumn).ToInt32()
             End Get
             Set(ByVal val As Int32)
                 ' Unlike the string overload, an Int32 is wrapped directly and is not run through
                 ' SetString.
                 Dim newColumnValue As ColumnValue = New ColumnValue(val)
-                SetValue(newColumnValue, RolesTable.RoleIDColumn)
+                SetValue(newColumnValue, TableUtils.RoleIDColumn)
 
             End Set
         End Property
@@ -178,7 +178,7 @@ Namespace Business
         Public ReadOnly Property RoleIDSpecified() As Boolean
             Get
                 ' An explicit null counts as unspecified, the same as a value that was never set.
-                Dim val As ColumnValue = GetValue(RolesTable.RoleIDColumn)
+                Dim val As ColumnValue = GetValue(TableUtils.RoleIDColumn)
                 If val Is Nothing OrElse val.IsNull Then
                     RoleIDSpecified = False
                 Else
@@ -192,7 +192,7 @@ Namespace Business
         ''' </summary>
         Public ReadOnly Property RoleIDDefault() As String
             Get
-                RoleIDDefault = RolesTable.RoleIDColumn.DefaultValue
+                RoleIDDefault = TableUtils.RoleIDColumn.DefaultValue
             End Get
         End Property
 
@@ -203,10 +203,10 @@ Namespace Business
         Public Property Role() As String
             Get
 
-                Return GetValue(RolesTable.RoleColumn).ToString()
+                Return GetValue(TableUtils.RoleColumn).ToString()
             End Get
             Set(ByVal val As String)
-                Me.SetString(val, RolesTable.RoleColumn)
+                Me.SetString(val, TableUtils.RoleColumn)
             End Set
         End Property
 
@@ -218,7 +218,7 @@ Namespace Business
         Public ReadOnly Property RoleSpecified() As Boolean
             Get
                 ' As with RoleIDSpecified, a null value reads as not specified.
-                Dim val As ColumnValue = GetValue(RolesTable.RoleColumn)
+                Dim val As ColumnValue = GetValue(TableUtils.RoleColumn)
                 If val Is Nothing OrElse val.IsNull Then
                     RoleSpecified = False
                 Else
@@ -229,7 +229,7 @@ Namespace Business
 
         Public ReadOnly Property RoleDefault() As String
             Get
-                RoleDefault = RolesTable.RoleColumn.DefaultValue
+                RoleDefault = TableUtils.RoleColumn.DefaultValue
             End Get
         End Property
 

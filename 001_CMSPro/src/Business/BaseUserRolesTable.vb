@@ -40,7 +40,7 @@ Public Class BaseUserRolesTable
         End Get
     End Property
 
-    Public Function GetRecordList(ByVal userId As String, ByVal filter As BaseFilter, ByVal orderBy As OrderBy, ByVal pageNumber As Integer, ByVal batchSize As Integer, Optional ByRef totalRows As Integer = Nothing) As System.Collections.ArrayList
+    Public Overloads Function GetRecordList(ByVal userId As String, ByVal filter As BaseFilter, ByVal orderBy As OrderBy, ByVal pageNumber As Integer, ByVal batchSize As Integer, Optional ByRef totalRows As Integer = Nothing) As System.Collections.ArrayList
         ' A Nothing userId leaves the caller's filter untouched. Otherwise the user filter is
         ' ANDed onto it.
         If Not IsNothing(userId) Then

@@ -56,7 +56,7 @@ Namespace Business
             End Get
         End Property
         
-        Public Function GetRecordList(ByVal userId As String, ByVal filter As BaseFilter, ByVal orderBy As BaseClasses.Data.OrderBy, ByVal pageNumber As Integer, ByVal batchSize As Integer, Optional ByRef totalRows As Integer = 0) As System.Collections.ArrayList Implements IUserIdentityTable.GetRecordList 
+        Public Overloads Function GetRecordList(ByVal userId As String, ByVal filter As BaseFilter, ByVal orderBy As BaseClasses.Data.OrderBy, ByVal pageNumber As Integer, ByVal batchSize As Integer, Optional ByRef totalRows As Integer = 0) As System.Collections.ArrayList Implements IUserIdentityTable.GetRecordList 
             ' Only Nothing skips the user filter. An empty string is still combined with And, so
             ' it narrows the result rather than returning every row.
             If Not IsNothing(userId) Then
@@ -103,7 +103,7 @@ Namespace Business
             Return UserRolesTable.Instance
         End Function
         
-        Public Function GetRecordList(ByVal userName As String, ByVal userPassword As String, ByVal filter As BaseFilter, ByVal orderBy As BaseClasses.Data.OrderBy, ByVal pageNumber As Integer, ByVal batchSize As Integer, Optional ByRef totalRows As Integer = 0) As System.Collections.ArrayList  Implements IUserIdentityTable.GetRecordList
+        Public Overloads Function GetRecordList(ByVal userName As String, ByVal userPassword As String, ByVal filter As BaseFilter, ByVal orderBy As BaseClasses.Data.OrderBy, ByVal pageNumber As Integer, ByVal batchSize As Integer, Optional ByRef totalRows As Integer = 0) As System.Collections.ArrayList  Implements IUserIdentityTable.GetRecordList
             ' OrElse adds the authentication filter when either value is given, so the filter can
             ' receive Nothing for the other one. With both Nothing the caller's filter alone
             ' decides the rows.

@@ -85,21 +85,6 @@ End Class
 
 
 ''' <summary>
-''' Controls the display of content_sections records in a list.
-''' </summary>
-''' <remarks>
-''' Use this control to display one or more content_sections records in a list.
-''' Each row in the list displays the <see cref="ContentSectionsTableControlRow"></see>
-''' web user control.
-''' </remarks>
-''' <seealso cref="ContentSectionsTableControlRow"></seealso>
-
-Public Class ContentSectionsTableControl
-    Inherits BaseContentSectionsTableControl
-
-End Class
-
-''' <summary>
 ''' The generated web user control class containing the record view of the projects table.
 ''' </summary>
 ''' <remarks>

@@ -39,5 +39,14 @@ Namespace Data
         
         
 #End Region
+
+    ''' <Summary>
+    '''   The custom adapter for the view. It is initially empty and inherits everything from
+    '''   BaseVwMultiPageLookupSqlView, so view-level customizations go here.
+    ''' </Summary>
+    Public Class VwMultiPageLookupSqlView
+        Inherits BaseVwMultiPageLookupSqlView
+
+    End Class
     
 End Namespace

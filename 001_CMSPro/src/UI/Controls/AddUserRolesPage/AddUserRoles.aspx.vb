@@ -18,7 +18,7 @@ Namespace UI.Controls.AddUserRolesPage
 ''' against concurrent edits.
 ''' </summary>
 Public Class BaseUserRolesRecordControl
-  Inherits CMSPro.BaseApplicationRecordControl
+  Inherits CMSPro.UI.BaseApplicationRecordControl
 
 #Region "Utility Methods"
 
@@ -422,12 +422,12 @@ Public Class BaseUserRolesRecordControl
         Dim pkValue As KeyValue = KeyValue.XmlToKey(UserRoles)
         
         ' Add record filter as AND condition.
-        wc.iAND(BaseUserRolesTable.UserRoleID, BaseFilter.ComparisonOperator.EQUALS, pkValue.GetColumnValue(BaseUserRolesTable.UserRoleID).ToString())
+        wc.iAND(BaseUserRolesTable.UserRoleID, BaseFilter.ComparisonOperator.EqualsTo, pkValue.GetColumnValue(BaseUserRolesTable.UserRoleID).ToString())
         
       Else
       
         ' Add record filter as AND condition.
-        wc.iAND(BaseUserRolesTable.UserRoleID, BaseFilter.ComparisonOperator.EQUALS, UserRoles)
+        wc.iAND(BaseUserRolesTable.UserRoleID, BaseFilter.ComparisonOperator.EqualsTo, UserRoles)
         
       End If
     Else

@@ -998,9 +998,9 @@ Public Class BaseContentUnitDefinitionTableControl
         ''' <summary>
         ''' Each access searches the control tree again.
         ''' </summary>
-        Public ReadOnly Property ContentUnitDefinitionPagination() As Global.IPagination
+        Public ReadOnly Property ContentUnitDefinitionPagination() As IPagination
             Get
-                Return CType(Utils.MiscUtils.FindControlRecursively(Me, "ContentUnitDefinitionPagination"),Global.IPagination)
+                Return CType(Utils.MiscUtils.FindControlRecursively(Me, "ContentUnitDefinitionPagination"),IPagination)
             End Get
         End Property
 

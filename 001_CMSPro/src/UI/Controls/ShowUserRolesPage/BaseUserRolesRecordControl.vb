@@ -275,9 +275,9 @@ Public Overridable Sub GetUIData()
                         ' against an older database schema - the ColumnValue member function did not always exist but was 
                         ' added to replace use of the .Value member variable to support complex keys.  If you get an error
                         ' simply replace .ColumnValue( with .Value( in the following.
-                        wc.iAND(UserRolesTable.UserRoleID, BaseFilter.ComparisonOperator.EQUAL_TO, pkValue.GetColumnValue(UserRolesTable.UserRoleID).ToString())
+                        wc.iAND(UserRolesTable.UserRoleID, BaseFilter.ComparisonOperator.EqualsTo, pkValue.GetColumnValue(UserRolesTable.UserRoleID).ToString())
                     Else
-                        wc.iAND(UserRolesTable.UserRoleID, BaseFilter.ComparisonOperator.EQUAL_TO, UserRoles )
+                        wc.iAND(UserRolesTable.UserRoleID, BaseFilter.ComparisonOperator.EqualsTo, UserRoles )
                     End If
 
                         Return wc

@@ -1,0 +1,15 @@
+' Stand-in for the generator's runtime library BaseClasses, written from its callers (CMSPro).
+
+Namespace BaseClasses.Utils
+
+    Public Class NetUtils
+
+        ''' <summary>HTML-encodes text for display; line breaks become &lt;br/&gt;.</summary>
+        Public Shared Function EncodeStringForHtmlDisplay(ByVal s As String) As String
+            If s Is Nothing Then Return ""
+            Dim encoded As String = HttpUtility.HtmlEncode(s)
+            Return encoded.Replace(vbCrLf, "<br/>").Replace(vbLf, "<br/>").Replace(vbCr, "<br/>")
+        End Function
+    End Class
+
+End Namespace
