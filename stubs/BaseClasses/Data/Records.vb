@@ -321,10 +321,6 @@ Namespace BaseClasses.Data
                 Case Else : Return False
             End Select
         End Function
-
-        Friend Function GetKeyOfRecord() As KeyValue
-            Return BuildKey()
-        End Function
     End Class
 
     <Serializable()> _
@@ -341,7 +337,7 @@ Namespace BaseClasses.Data
         End Sub
 
         Public Function GetID() As KeyValue Implements IPrimaryKeyRecord.GetID
-            Return GetKeyOfRecord()
+            Return BuildKey()
         End Function
 
         ''' <summary>INSERTs the record (identity key read back).</summary>
