@@ -20,13 +20,39 @@ Namespace BaseClasses.Data
         Friend Shared Function Compare(ByVal b As SqlBuilder, ByVal left As String, ByVal op As ComparisonOperator, ByVal col As BaseColumn, ByVal value As String) As String
             Select Case op
                 Case ComparisonOperator.Contains
+                    If value IsNot Nothing AndAlso value.Contains("[") Then Return "UPPER(" & left & ") GLOB '*' || " & b.AddParameter(LikeToGlob(value)) & " || '*'"
                     Return left & " LIKE '%' || " & b.AddParameter(If(value, "")) & " || '%'"
                 Case ComparisonOperator.Starts_With
+                    If value IsNot Nothing AndAlso value.Contains("[") Then Return "UPPER(" & left & ") GLOB " & b.AddParameter(LikeToGlob(value)) & " || '*'"
                     Return left & " LIKE " & b.AddParameter(If(value, "")) & " || '%'"
                 Case Else
                     If value Is Nothing Then Return left & " IS NULL"
                     Return left & " = " & b.AddParameter(SqlBuilder.ToDbValue(col, value))
             End Select
+        End Function
+
+        ' SQL Server's LIKE takes [...] character classes (the type-ahead searches pass
+        ' "[^a-zA-Z0-9]" & text for "a word starting with text"); SQLite's LIKE does not, its GLOB
+        ' does. The pattern is upper-cased (GLOB is case-sensitive, LIKE is not) and %, _ become *, ?.
+        Private Shared Function LikeToGlob(ByVal value As String) As String
+            Dim sb As New System.Text.StringBuilder()
+            Dim inClass As Boolean = False
+            For Each ch As Char In value.ToUpperInvariant()
+                If inClass Then
+                    inClass = ch <> "]"c
+                    sb.Append(ch)
+                ElseIf ch = "["c Then
+                    inClass = True
+                    sb.Append(ch)
+                ElseIf ch = "%"c OrElse ch = "_"c Then
+                    sb.Append(If(ch = "%"c, "*", "?"))
+                ElseIf ch = "*"c OrElse ch = "?"c Then
+                    sb.Append("[").Append(ch).Append("]")
+                Else
+                    sb.Append(ch)
+                End If
+            Next
+            Return sb.ToString()
         End Function
 
         Public Shared Function CombineFilters(ByVal op As CompoundFilter.CompoundingOperators, ByVal f1 As BaseFilter, ByVal f2 As BaseFilter) As BaseFilter
