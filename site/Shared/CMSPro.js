@@ -126,3 +126,39 @@ function getRolloverPopup() {
     gRolloverPopup = popup;
     return popup;
 }
+
+// Completions for a search box (textBoxId, the ClientID of an asp:TextBox): an HTML datalist
+// bound to the box, filled as the user types from PageMethods[methodName](prefixText, count),
+// a Shared WebMethod of the page returning a String() (e.g. the table control's
+// GetAutoCompletionList_<X>SearchArea). The page needs a ScriptManager with EnablePageMethods.
+function CMSProAutoComplete(textBoxId, methodName, count) {
+    var box = document.getElementById(textBoxId);
+    if (!box || typeof PageMethods === "undefined" || !PageMethods[methodName]) return;
+    var list = document.createElement("datalist");
+    list.id = textBoxId + "_completions";
+    box.parentNode.insertBefore(list, box.nextSibling);
+    box.setAttribute("list", list.id);
+    box.setAttribute("autocomplete", "off");
+    var timer = null, asked = null;
+    box.addEventListener("input", function () {
+        if (timer) window.clearTimeout(timer);
+        var text = box.value;
+        if (text.replace(/^\s+|\s+$/g, "") === "") {
+            list.innerHTML = "";
+            return;
+        }
+        // Ask once the user pauses; answers to older questions are dropped.
+        timer = window.setTimeout(function () {
+            asked = text;
+            PageMethods[methodName](text, count, function (result) {
+                if (asked !== text) return;
+                list.innerHTML = "";
+                for (var i = 0; result && i < result.length; i++) {
+                    var option = document.createElement("option");
+                    option.value = result[i];
+                    list.appendChild(option);
+                }
+            }, function () { });
+        }, 250);
+    });
+}
