@@ -269,10 +269,11 @@ Namespace BaseClasses.Data
         End Function
 
         ''' <summary>The concurrency checksum of the row as loaded; Nothing when the table has no
-        ''' concurrency method.</summary>
+        ''' concurrency method or the record was never read from the database (a new record has no
+        ''' stored row to compare with).</summary>
         Public Function GetCheckSumValue() As ColumnValue
-            If String.IsNullOrEmpty(Definition.ConcurrencyMethod) Then Return Nothing
-            Return New ColumnValue(If(_checksum, ComputeChecksum()))
+            If String.IsNullOrEmpty(Definition.ConcurrencyMethod) OrElse _checksum Is Nothing Then Return Nothing
+            Return New ColumnValue(_checksum)
         End Function
 
         ''' <summary>PK → the XML key; FV:column → the raw field value; FK:constraint → the raw value
