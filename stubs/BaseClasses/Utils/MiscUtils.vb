@@ -10,18 +10,24 @@ Namespace BaseClasses.Utils
         Friend Const PleaseSelect As String = "--PLEASE_SELECT--"
 
         ''' <summary>Depth-first search below parent for a control with this ID (exact case first,
-        ''' then ignoring case); Nothing if none.</summary>
+        ''' then ignoring case); Nothing if none. The items of data-bound controls (a table's
+        ''' Repeater) are searched last: reading a Repeater's Controls makes it build its items, and
+        ''' before its view state is loaded (the tables look up their pager in Init) it builds none
+        ''' and keeps none for the rest of the postback.</summary>
         Public Shared Function FindControlRecursively(ByVal parent As Control, ByVal id As String) As Control
             If parent Is Nothing OrElse id Is Nothing Then Return Nothing
-            Dim found As Control = Find(parent, id, StringComparison.Ordinal)
-            If found Is Nothing Then found = Find(parent, id, StringComparison.OrdinalIgnoreCase)
+            Dim found As Control = Find(parent, id, StringComparison.Ordinal, False)
+            If found Is Nothing Then found = Find(parent, id, StringComparison.OrdinalIgnoreCase, False)
+            If found Is Nothing Then found = Find(parent, id, StringComparison.Ordinal, True)
+            If found Is Nothing Then found = Find(parent, id, StringComparison.OrdinalIgnoreCase, True)
             Return found
         End Function
 
-        Private Shared Function Find(ByVal parent As Control, ByVal id As String, ByVal comparison As StringComparison) As Control
+        Private Shared Function Find(ByVal parent As Control, ByVal id As String, ByVal comparison As StringComparison, ByVal intoDataBound As Boolean) As Control
             For Each child As Control In parent.Controls
                 If String.Equals(child.ID, id, comparison) Then Return child
-                Dim found As Control = Find(child, id, comparison)
+                If Not intoDataBound AndAlso (TypeOf child Is Repeater OrElse TypeOf child Is BaseDataList OrElse TypeOf child Is DataBoundControl) Then Continue For
+                Dim found As Control = Find(child, id, comparison, intoDataBound)
                 If found IsNot Nothing Then Return found
             Next
             Return Nothing
