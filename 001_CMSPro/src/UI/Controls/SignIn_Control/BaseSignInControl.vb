@@ -74,7 +74,9 @@ Public Class BaseSignInControl
             DbUtils.EndTransaction()
         End Try
         Dim target As String = Request.QueryString("RedirectUrl")
-        If String.IsNullOrEmpty(target) Then
+        ' Only a page of this site ("/path", not "//host" or "/\host"): no redirect to other sites.
+        If String.IsNullOrEmpty(target) OrElse Not target.StartsWith("/") OrElse _
+           (target.Length > 1 AndAlso (target(1) = "/"c OrElse target(1) = "\"c)) Then
             target = "~/Projects/ShowProjectsTablePage.aspx"
         End If
         Response.Redirect(target)
