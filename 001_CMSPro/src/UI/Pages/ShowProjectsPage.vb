@@ -21,14 +21,8 @@ Public Class ShowProjectsPage
             Me.ValidationSummary1.HeaderText = GetResourceValue("ValidationSummaryHeaderText", "CMSPro")
             LoadData()
         ElseIf Me.Request("__EVENTTARGET") = "ChildWindowPostBack" Then
-            Try
-                DbUtils.StartTransaction()
-                Me.DataBind()
-            Catch ex As Exception
-                MiscUtils.RegisterJScriptAlert(Me, "Page_Load_Error_Message", ex.Message)
-            Finally
-                DbUtils.EndTransaction()
-            End Try
+            ' A popup changed data: reload, as a DataBind alone would empty the tables.
+            LoadData()
         End If
     End Sub
 
