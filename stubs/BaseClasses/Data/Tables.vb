@@ -263,10 +263,11 @@ Namespace BaseClasses.Data
             End SyncLock
         End Function
 
-        ''' <summary>The singleton (Shared "Instance" field) of the table class named tableClassName.</summary>
+        ''' <summary>The singleton (Shared "Instance" field) of the table class named tableClassName;
+        ''' Nothing when that is no table class (the name may come from a request).</summary>
         Public Shared Function CreateInstance(ByVal tableClassName As String) As BaseTable
             Dim t As Type = ResolveType(tableClassName)
-            If t Is Nothing Then Return Nothing
+            If t Is Nothing OrElse Not GetType(BaseTable).IsAssignableFrom(t) Then Return Nothing
             Dim f As FieldInfo = t.GetField("Instance", BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.FlattenHierarchy)
             If f IsNot Nothing Then Return TryCast(f.GetValue(Nothing), BaseTable)
             Dim p As PropertyInfo = t.GetProperty("Instance", BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.FlattenHierarchy)

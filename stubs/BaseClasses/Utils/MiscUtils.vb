@@ -115,7 +115,7 @@ Namespace BaseClasses.Utils
             Dim table As BaseTable = BaseTable.CreateInstance(tableName)
             If table Is Nothing Then Throw New ArgumentException("Unknown table " & tableName)
             Dim col As BaseColumn = table.TableDefinition.GetByName(columnName)
-            If col Is Nothing Then Throw New ArgumentException("Unknown column " & columnName)
+            If col Is Nothing OrElse TypeOf col Is PasswordColumn Then Throw New ArgumentException("Unknown column " & columnName)
             Dim rec As BaseRecord = CType(table.GetRecordData(recordId, False), BaseRecord)
             If rec Is Nothing Then Return ""
             Return rec.Format(col)
