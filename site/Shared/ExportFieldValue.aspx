@@ -1,0 +1,1 @@
+<%@ Page Inherits="CMSPro.UI.Pages.ExportFieldValue" AutoEventWireup="false" %>
