@@ -73,7 +73,7 @@ Public Class WebSession
         Next
         For Each m As Match In Regex.Matches(Html, "<textarea\b([^>]*)>(.*?)</textarea>", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             Dim a As Dictionary(Of String, String) = Attributes("<textarea " & m.Groups(1).Value & ">")
-            If a.ContainsKey("name") Then values(a("name")) = WebUtility.HtmlDecode(m.Groups(2).Value.TrimStart(ControlChars.Lf))
+            If a.ContainsKey("name") Then values(a("name")) = Regex.Replace(WebUtility.HtmlDecode(m.Groups(2).Value), "^\r?\n", "")
         Next
         Return values
     End Function
