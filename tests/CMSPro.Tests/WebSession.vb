@@ -48,7 +48,7 @@ Public Class WebSession
     ''' <summary>The form's current values, as a browser would post them without a button.</summary>
     Public Function FormValues() As Dictionary(Of String, String)
         Dim values As New Dictionary(Of String, String)
-        For Each m As Match In Regex.Matches(Html, "<input\b[^>]*>", RegexOptions.IgnoreCase)
+        For Each m As Match In Regex.Matches(Html, "<input\b(?:[^>""']|""[^""]*""|'[^']*')*>", RegexOptions.IgnoreCase)
             Dim a As Dictionary(Of String, String) = Attributes(m.Value)
             If Not a.ContainsKey("name") Then Continue For
             Dim type As String = If(a.ContainsKey("type"), a("type").ToLowerInvariant(), "text")
