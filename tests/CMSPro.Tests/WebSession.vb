@@ -162,4 +162,52 @@ Public Class WebSession
         Return result
     End Function
 
+    ''' <summary>Posts the form back as multipart/form-data with one file (field fileId) on top of its
+    ''' current values and the given pairs, as a browser does for a form with a file upload.</summary>
+    Public Function SubmitFile(ByVal fileId As String, ByVal fileName As String, ByVal content As Byte(), ParamArray pairs() As String) As String
+        Dim values As Dictionary(Of String, String) = FormValues()
+        For i As Integer = 0 To pairs.Length - 2 Step 2
+            values(pairs(i)) = pairs(i + 1)
+        Next
+        Dim boundary As String = "----cmspro" & Guid.NewGuid().ToString("N")
+        Dim utf8 As Text.Encoding = Text.Encoding.UTF8
+        Using body As New MemoryStream()
+            For Each pair As KeyValuePair(Of String, String) In values
+                Dim part As Byte() = utf8.GetBytes("--" & boundary & vbCrLf & "Content-Disposition: form-data; name=""" & pair.Key & """" & vbCrLf & vbCrLf & pair.Value & vbCrLf)
+                body.Write(part, 0, part.Length)
+            Next
+            Dim head As Byte() = utf8.GetBytes("--" & boundary & vbCrLf & "Content-Disposition: form-data; name=""" & FieldName(fileId) & """; filename=""" & fileName & """" & vbCrLf & "Content-Type: application/octet-stream" & vbCrLf & vbCrLf)
+            body.Write(head, 0, head.Length)
+            body.Write(content, 0, content.Length)
+            Dim tail As Byte() = utf8.GetBytes(vbCrLf & "--" & boundary & "--" & vbCrLf)
+            body.Write(tail, 0, tail.Length)
+            Return Post(FormAction(), "multipart/form-data; boundary=" & boundary, body.ToArray())
+        End Using
+    End Function
+
+    ''' <summary>The Content-Type of the last GetBytes response.</summary>
+    Public Property ContentType As String
+
+    ''' <summary>GETs path and returns the response body as bytes (Status, Url and ContentType are set;
+    ''' Html is not).</summary>
+    Public Function GetBytes(ByVal path As String) As Byte()
+        Dim request As HttpWebRequest = CType(WebRequest.Create(New Uri(New Uri(_baseUrl), path)), HttpWebRequest)
+        request.CookieContainer = _cookies
+        Dim response As HttpWebResponse
+        Try
+            response = CType(request.GetResponse(), HttpWebResponse)
+        Catch ex As WebException When ex.Response IsNot Nothing
+            response = CType(ex.Response, HttpWebResponse)
+        End Try
+        Using response
+            Status = CInt(response.StatusCode)
+            Url = response.ResponseUri
+            ContentType = response.ContentType
+            Using body As New MemoryStream()
+                response.GetResponseStream().CopyTo(body)
+                Return body.ToArray()
+            End Using
+        End Using
+    End Function
+
 End Class
