@@ -19,6 +19,9 @@ Namespace BaseClasses.Utils
         End Function
 
         Private Shared Function Find(ByVal parent As Control, ByVal id As String, ByVal comparison As StringComparison) As Control
+            ' Only children that exist are searched: reading Controls of a Repeater makes its items,
+            ' and before its view state is loaded (Init of a postback) it would make none for good.
+            If Not parent.HasControls() Then Return Nothing
             For Each child As Control In parent.Controls
                 If String.Equals(child.ID, id, comparison) Then Return child
                 Dim found As Control = Find(child, id, comparison)
