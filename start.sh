@@ -14,6 +14,8 @@ if [ ! -f "$SITE/App_Data/CMSPro.db" ]; then
   sqlite3 "$SITE/App_Data/CMSPro.db" < site/App_Data/CMSPro.sql
 fi
 RUN=$(mktemp -d /tmp/cmspro-run.XXXXXX)
+# nginx workers (not root) keep large request bodies, such as a long __VIEWSTATE, in $RUN/body.
+chmod 755 "$RUN"
 # ASP.NET compiles the markup under $TMPDIR: one folder per run keeps two sites apart.
 export TMPDIR=$RUN
 cat > "$RUN/nginx.conf" <<CONF
