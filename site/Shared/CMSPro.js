@@ -126,3 +126,57 @@ function getRolloverPopup() {
     gRolloverPopup = popup;
     return popup;
 }
+
+// Completions for a search box: as the user types, the page method methodName(prefixText, count)
+// (a Shared WebMethod of the page, called through the ScriptManager's PageMethods proxy) is asked
+// for at most count suggestions, which fill an HTML datalist tied to the text box. Hook it up
+// after the box: <script>cmsproAutoComplete("SearchBoxClientId", "GetAutoCompletionList_X", 10);</script>
+function cmsproAutoComplete(textBoxId, methodName, count) {
+    var box = document.getElementById(textBoxId);
+    if (!box) {
+        if (document.readyState === "loading") {
+            document.addEventListener("DOMContentLoaded", function () { cmsproAutoComplete(textBoxId, methodName, count); });
+        }
+        return;
+    }
+    var list = document.createElement("datalist");
+    list.id = textBoxId + "_completions";
+    box.parentNode.insertBefore(list, box.nextSibling);
+    box.setAttribute("list", list.id);
+    box.setAttribute("autocomplete", "off");
+    var asked = null;
+    box.addEventListener("input", function () {
+        var text = box.value;
+        if (text === asked) return;
+        asked = text;
+        if (text.replace(/\s+/g, "") === "" || typeof PageMethods === "undefined" || !PageMethods[methodName]) {
+            list.innerHTML = "";
+            return;
+        }
+        PageMethods[methodName](text, count, function (result) {
+            if (box.value !== text) return;   // an answer to an older text
+            list.innerHTML = "";
+            for (var i = 0; result && i < result.length; i++) {
+                var option = document.createElement("option");
+                option.value = result[i];
+                list.appendChild(option);
+            }
+        }, function () { list.innerHTML = ""; });
+    });
+}
+
+// "Toggle all" check box of a list: checks or unchecks every check box whose name ends with
+// "$" + idSuffix (or is idSuffix), e.g. the row selection boxes. source may be the check box or
+// the span ASP.NET wraps around it.
+function cmsproToggleAll(source, idSuffix) {
+    var box = source.tagName === "INPUT" ? source : source.getElementsByTagName("input")[0];
+    if (!box) return;
+    var inputs = (box.form || document).getElementsByTagName("input");
+    for (var i = 0; i < inputs.length; i++) {
+        var name = inputs[i].name || "";
+        if (inputs[i].type === "checkbox" && inputs[i] !== box &&
+            (name === idSuffix || name.slice(-idSuffix.length - 1) === "$" + idSuffix)) {
+            inputs[i].checked = box.checked;
+        }
+    }
+}
