@@ -34,8 +34,17 @@ Partial Public Class ShowUsersTablePage
 
 #Region "Ajax Methods"
 
-    <System.Web.Services.WebMethod()> _
+    ''' <summary>
+    ''' The whole value behind this page's rollover (a full name cut short in the list). Any
+    ''' request reaches the method, so it serves only that column and only to a signed-in user
+    ''' (GenerateCode's copy would hand anyone any column, the users' passwords too).
+    ''' </summary>
+    <System.Web.Services.WebMethod(EnableSession:=True)> _
     Public Shared Function GetRecordFieldValue(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal title As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
+        If System.Web.HttpContext.Current.Session("UserID") Is Nothing OrElse _
+           tableName <> "CMSPro.Business.UsersTable, App_Code" OrElse columnName <> "fullname" Then
+            Return Nothing
+        End If
         Dim fieldValue As String = BaseClasses.Utils.MiscUtils.GetFieldData(tableName, recordID, columnName)
         fieldValue = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(fieldValue)
         Return New Object() {title, fieldValue, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar, Nothing}
@@ -43,10 +52,14 @@ Partial Public Class ShowUsersTablePage
 
     ''' <summary>
     ''' Completions for the search box (Shared/CMSPro.js cmsproAutoComplete): the table control's
-    ''' suggestions from full names and user names. The control reads the session.
+    ''' suggestions from full names and user names, for a signed-in user. The control reads the
+    ''' session.
     ''' </summary>
     <System.Web.Services.WebMethod(EnableSession:=True)> _
     Public Shared Function GetAutoCompletionList_UsersSearchArea(ByVal prefixText As String, ByVal count As Integer) As String()
+        If System.Web.HttpContext.Current.Session("UserID") Is Nothing Then
+            Return New String() {}
+        End If
         Return New CMSPro.UI.Controls.ShowUsersTablePage.UsersTableControl().GetAutoCompletionList_UsersSearchArea(prefixText, count)
     End Function
 
