@@ -162,3 +162,19 @@ function CMSProAutoComplete(textBoxId, methodName, count) {
         }, 250);
     });
 }
+
+// "Toggle all" check box of a list: checks or unchecks every check box whose name ends with
+// "$" + idSuffix (or is idSuffix), e.g. the row selection boxes. source may be the check box or
+// the span ASP.NET wraps around it.
+function cmsproToggleAll(source, idSuffix) {
+    var box = source.tagName === "INPUT" ? source : source.getElementsByTagName("input")[0];
+    if (!box) return;
+    var inputs = (box.form || document).getElementsByTagName("input");
+    for (var i = 0; i < inputs.length; i++) {
+        var name = inputs[i].name || "";
+        if (inputs[i].type === "checkbox" && inputs[i] !== box &&
+            (name === idSuffix || name.slice(-idSuffix.length - 1) === "$" + idSuffix)) {
+            inputs[i].checked = box.checked;
+        }
+    }
+}
