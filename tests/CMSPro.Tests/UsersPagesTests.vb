@@ -53,7 +53,7 @@ Public Class UsersPagesTests
         Assert.Contains("Mark Manager", _s.Html)
         Assert.DoesNotContain("Oscar Owner", _s.Html)
         Assert.Contains("value=""manag""", _s.Html)
-        Assert.Contains("cmsproAutoComplete(""UsersSearchArea"", ""GetAutoCompletionList_UsersSearchArea""", _s.Html)
+        Assert.Contains("CMSProAutoComplete(""UsersSearchArea"", ""GetAutoCompletionList_UsersSearchArea""", _s.Html)
         Assert.Equal("{""d"":[""Oscar Owner""]}", _s.PageMethod("users/ShowUsersTablePage.aspx", "GetAutoCompletionList_UsersSearchArea", "{""prefixText"":""osc"",""count"":10}"))
     End Sub
 

@@ -109,13 +109,6 @@ Namespace UI
             Return tickets
         End Function
 
-        Protected Overrides Sub OnPreInit(ByVal e As System.EventArgs)
-            ' Mono sends text/html without a charset unless one is set; browsers then read the
-            ' UTF-8 pages as windows-1252 and post non-ASCII input (a name like "Zoë") back so.
-            Me.Response.Charset = "utf-8"
-            MyBase.OnPreInit(e)
-        End Sub
-
         Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
             ' The ticket of this postback is used up now, whether or not a handler asks.
             Dim refresh As Boolean = Me.IsPageRefresh
