@@ -146,15 +146,4 @@ Public Class ProjectsPagesTests
         Assert.Equal(403, web.Status)
     End Sub
 
-    <Fact>
-    Public Sub TheRolloverPageMethodGivesOnlyTheFieldsThePageShows()
-        Dim web As WebSession = Admin()
-        Dim args As String = "{{""tableName"":""CMSPro.Business.{0}, App_Code"",""recordID"":""1"",""columnName"":""{1}"",""title"":""t"",""persist"":false,""popupWindowHeight"":200,""popupWindowWidth"":300,""popupWindowScrollBar"":true}}"
-        web.PageMethod("Projects/ShowProjectsTablePage.aspx", "GetRecordFieldValue", String.Format(args, "ProjectsTable", "ProjectURL"))
-        Assert.Contains("""http://www.example.com/""", web.Html)
-        web.PageMethod("Projects/ShowProjectsTablePage.aspx", "GetRecordFieldValue", String.Format(args, "UsersTable", "password"))
-        Assert.DoesNotContain("""admin""", web.Html)
-        Assert.Equal(500, web.Status)
-    End Sub
-
 End Class

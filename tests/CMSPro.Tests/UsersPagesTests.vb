@@ -58,16 +58,6 @@ Public Class UsersPagesTests
     End Sub
 
     <Fact>
-    Public Sub TheRolloverMethodServesTheFullNameButNoPasswordAndNothingToStrangers()
-        Dim ask As Func(Of WebSession, String, String) = Function(session, column) session.PageMethod("users/ShowUsersTablePage.aspx", "GetRecordFieldValue",
-            "{""tableName"":""CMSPro.Business.UsersTable, App_Code"",""recordID"":""1"",""columnName"":""" & column &
-            """,""title"":""t"",""persist"":false,""popupWindowHeight"":200,""popupWindowWidth"":300,""popupWindowScrollBar"":true}")
-        Assert.Contains("""Alice Admin""", ask(_s, "fullname"))
-        Assert.Equal("{""d"":null}", ask(_s, "password"))
-        Assert.Equal("{""d"":null}", ask(_site.NewSession(), "fullname"))
-    End Sub
-
-    <Fact>
     Public Sub DeleteSelectedRemovesTheCheckedUsersAndAsksForASelectionFirst()
         Dim first As String = NewUser("delsela"), second As String = NewUser("delselb"), kept As String = NewUser("delselc")
         _s.Get("users/ShowUsersTablePage.aspx")

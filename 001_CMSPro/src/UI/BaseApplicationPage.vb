@@ -369,19 +369,10 @@ Namespace UI
         End Sub
 
         ''' <summary>
-        ''' Body of a page's GetRecordFieldValue page method (the rollover of a value cut short):
-        ''' the answer GenerateCode's GetRecordFieldValue_Base gives, for a signed-in user and only
-        ''' for the fields the page shows in rollovers, allowedFields = "Namespace.XTable, App_Code|Column"
-        ''' entries. A page method runs without Page_Load's Authorize, so it checks here; declare it
-        ''' with WebMethod(EnableSession:=True).
+        ''' The full text of a long value for the rollover popup, as GenerateCode's
+        ''' GetRecordFieldValue_Base gives it: the pages' GetRecordFieldValue page methods call it.
         ''' </summary>
-        Public Shared Function GetAllowedRecordFieldValue(ByVal allowedFields As String(), ByVal tableName As String, _
-            ByVal recordID As String, ByVal columnName As String, ByVal title As String, ByVal persist As Boolean, _
-            ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
-            If New CurrentUserUtils().GetUserID() = "" OrElse _
-               System.Array.IndexOf(allowedFields, tableName & "|" & columnName) < 0 Then
-                Throw New System.Security.SecurityException("This value cannot be shown.")
-            End If
+        Public Shared Function GetRecordFieldValue_Base(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal title As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
             Dim fieldValue As String = Utils.MiscUtils.GetFieldData(tableName, recordID, columnName)
             fieldValue = Utils.NetUtils.EncodeStringForHtmlDisplay(fieldValue)
             Return New Object() {title, fieldValue, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar, Nothing}

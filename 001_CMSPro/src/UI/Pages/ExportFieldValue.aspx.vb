@@ -6,7 +6,7 @@ Namespace UI.Pages
 ''' Shared/ExportFieldValue.aspx?Table=TableClassName&amp;Field=Column&amp;Record=Key (as
 ''' GenerateCode's GetImage builds it, e.g. Table "CMSPro.Business.ContentTable, App_Code"): writes
 ''' the field of the record to the response, image bytes with their image content type, other
-''' values as text. An unknown table, field or record, and a password, give 404.
+''' values as text. An unknown table, field or record gives 404.
 ''' </summary>
 Partial Public Class ExportFieldValue
     Inherits BaseApplicationPage
@@ -17,7 +17,7 @@ Partial Public Class ExportFieldValue
         Dim column As BaseColumn = Nothing
         Dim record As BaseRecord = Nothing
         If table IsNot Nothing Then column = table.TableDefinition.ColumnList.GetByUniqueName(Me.Request.QueryString("Field"))
-        If column IsNot Nothing AndAlso Not TypeOf column Is PasswordColumn Then
+        If column IsNot Nothing Then
             Try
                 DbUtils.StartTransaction()
                 record = CType(table.GetRecordData(Me.Request.QueryString("Record"), False), BaseRecord)

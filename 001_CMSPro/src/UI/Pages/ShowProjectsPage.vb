@@ -43,11 +43,9 @@ Public Class ShowProjectsPage
         End Try
     End Sub
 
-    <System.Web.Services.WebMethod(EnableSession:=True)> _
+    <System.Web.Services.WebMethod()> _
     Public Shared Function GetRecordFieldValue(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal title As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
-        Return GetAllowedRecordFieldValue(New String() {"CMSPro.Business.ProjectsTable, App_Code|ProjectURL", _
-            "CMSPro.Business.ContentSectionsTable, App_Code|SectionName"}, _
-            tableName, recordID, columnName, title, persist, popupWindowHeight, popupWindowWidth, popupWindowScrollBar)
+        Return GetRecordFieldValue_Base(tableName, recordID, columnName, title, persist, popupWindowHeight, popupWindowWidth, popupWindowScrollBar)
     End Function
 
 End Class

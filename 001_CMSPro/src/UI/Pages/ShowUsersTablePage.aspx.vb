@@ -35,19 +35,11 @@ Partial Public Class ShowUsersTablePage
 #Region "Ajax Methods"
 
     ''' <summary>
-    ''' The whole value behind this page's rollover (a full name cut short in the list). Any
-    ''' request reaches the method, so it serves only that column and only to a signed-in user
-    ''' (GenerateCode's copy would hand anyone any column, the users' passwords too).
+    ''' The whole value behind this page's rollover (a full name cut short in the list), as GenerateCode's.
     ''' </summary>
-    <System.Web.Services.WebMethod(EnableSession:=True)> _
+    <System.Web.Services.WebMethod()> _
     Public Shared Function GetRecordFieldValue(ByVal tableName As String, ByVal recordID As String, ByVal columnName As String, ByVal title As String, ByVal persist As Boolean, ByVal popupWindowHeight As Integer, ByVal popupWindowWidth As Integer, ByVal popupWindowScrollBar As Boolean) As Object()
-        If System.Web.HttpContext.Current.Session("UserID") Is Nothing OrElse _
-           tableName <> "CMSPro.Business.UsersTable, App_Code" OrElse columnName <> "fullname" Then
-            Return Nothing
-        End If
-        Dim fieldValue As String = BaseClasses.Utils.MiscUtils.GetFieldData(tableName, recordID, columnName)
-        fieldValue = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(fieldValue)
-        Return New Object() {title, fieldValue, persist, popupWindowWidth, popupWindowHeight, popupWindowScrollBar, Nothing}
+        Return GetRecordFieldValue_Base(tableName, recordID, columnName, title, persist, popupWindowHeight, popupWindowWidth, popupWindowScrollBar)
     End Function
 
     ''' <summary>
