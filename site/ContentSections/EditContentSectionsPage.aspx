@@ -1,4 +1,4 @@
-<%@ Page Inherits="CMSPro.UI.Pages.EditContentSectionsPage" %>
+<%@ Page EnableEventValidation="false" Inherits="CMSPro.UI.Pages.EditContentSectionsPage" %>
 <%@ Register TagPrefix="CMSPro" TagName="Header" Src="../Shared/Header.ascx" %>
 <%@ Register TagPrefix="CMSPro" TagName="Menu" Src="../Shared/Menu.ascx" %>
 <%@ Register TagPrefix="CMSPro" TagName="Footer" Src="../Shared/Footer.ascx" %>
