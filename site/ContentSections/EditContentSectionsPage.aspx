@@ -20,7 +20,7 @@
         <td><asp:Literal id="ProjectIDLabel" runat="server" Text="Project" /></td>
         <td><asp:Literal id="ProjectID" runat="server" />
           <%-- The project of a section is not changed here. --%>
-          <asp:ImageButton id="ProjectIDAddRecordLink" runat="server" Visible="false" CausesValidation="false" RedirectUrl="../Projects/AddProjectsPage.aspx" ImageUrl="~/Shared/images/add.svg" AlternateText="+" /></td>
+          <asp:ImageButton id="ProjectIDAddRecordLink" runat="server" Visible="false" CausesValidation="false" RedirectUrl="../Projects/AddProjectsPage.aspx" ImageUrl="~/Shared/images/new.png" AlternateText="+" /></td>
       </tr>
       <tr>
         <td><asp:Literal id="SectionNameLabel" runat="server" Text="Section Name" /></td>
@@ -30,7 +30,7 @@
       <tr>
         <td><asp:Literal id="ContentOwnerLabel" runat="server" Text="Content Owner" /></td>
         <td><asp:DropDownList id="ContentOwner" runat="server" />
-          <asp:ImageButton id="ContentOwnerAddRecordLink" runat="server" CausesValidation="false" RedirectUrl="../users/AddUsersPage.aspx" ImageUrl="~/Shared/images/add.svg" AlternateText="+" ToolTip="Add a user" />
+          <asp:ImageButton id="ContentOwnerAddRecordLink" runat="server" CausesValidation="false" RedirectUrl="../users/AddUsersPage.aspx" ImageUrl="~/Shared/images/new.png" AlternateText="+" ToolTip="Add a user" />
           <asp:RequiredFieldValidator id="ContentOwnerRequired" runat="server" ControlToValidate="ContentOwner" InitialValue="--PLEASE_SELECT--" Display="Dynamic" Text="*" ErrorMessage="Content Owner is required." /></td>
       </tr>
     </table>

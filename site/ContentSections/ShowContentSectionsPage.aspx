@@ -15,7 +15,7 @@
   <CMSPro:Menu id="MenuV" runat="server" />
   <Ctl:ContentSectionsRecordControl id="ContentSectionsRecordControl" runat="server">
     <h2><asp:Literal id="ContentSectionsTitle" runat="server" Text="Content Section" />
-      <asp:ImageButton id="ContentSectionsDialogEditButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/edit.svg" AlternateText="Edit" ToolTip="Edit this section" /></h2>
+      <asp:ImageButton id="ContentSectionsDialogEditButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/edit.png" AlternateText="Edit" ToolTip="Edit this section" /></h2>
     <table class="form">
       <tr>
         <td><asp:Literal id="SectionNameLabel" runat="server" Text="Section Name" /></td>
@@ -45,7 +45,7 @@
       <asp:Repeater id="ContentUnitDefinitionTableControlRepeater" runat="server"><ItemTemplate>
         <Ctl:ContentUnitDefinitionTableControlRow id="ContentUnitDefinitionTableControlRow" runat="server">
       <tr>
-        <td><asp:ImageButton id="ContentUnitDefinitionRowEditButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/edit.svg" AlternateText="Edit content" ToolTip="Edit the content of this unit" /></td>
+        <td><asp:ImageButton id="ContentUnitDefinitionRowEditButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/edit.png" AlternateText="Edit content" ToolTip="Edit the content of this unit" /></td>
         <td><asp:Literal id="ContentUnitDescription" runat="server" /></td>
       </tr>
         </Ctl:ContentUnitDefinitionTableControlRow>

@@ -21,7 +21,7 @@
       <CMSPro:ThemeButton id="ContentSectionsSearchButton" runat="server" Text="Search" />
     </div>
     <div class="toolbar">
-      <asp:ImageButton id="ContentSectionsNewButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/add.svg" AlternateText="New" ToolTip="Add a content section" />
+      <asp:ImageButton id="ContentSectionsNewButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/new.png" AlternateText="New" ToolTip="Add a content section" />
       <asp:Label id="ContentSectionsTotalItems" runat="server" /> sections
       <CMSPro:Pagination id="ContentSectionsPagination" runat="server" />
     </div>
@@ -35,9 +35,9 @@
         <Ctl:ContentSectionsTableControlRow id="ContentSectionsTableControlRow" runat="server">
       <tr>
         <td>
-          <asp:ImageButton id="ContentSectionsRowViewButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/view.svg" AlternateText="View" ToolTip="View this section" />
-          <asp:ImageButton id="ContentSectionsRowEditButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/edit.svg" AlternateText="Edit" ToolTip="Edit this section" />
-          <asp:ImageButton id="ContentSectionsRowDeleteButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/delete.svg" AlternateText="Delete" ToolTip="Delete this section" />
+          <asp:ImageButton id="ContentSectionsRowViewButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/view.png" AlternateText="View" ToolTip="View this section" />
+          <asp:ImageButton id="ContentSectionsRowEditButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/edit.png" AlternateText="Edit" ToolTip="Edit this section" />
+          <asp:ImageButton id="ContentSectionsRowDeleteButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/delete.png" AlternateText="Delete" ToolTip="Delete this section" />
         </td>
         <td><asp:Literal id="SectionName" runat="server" /></td>
         <td><asp:LinkButton id="ContentOwner" runat="server" CausesValidation="false" /></td>

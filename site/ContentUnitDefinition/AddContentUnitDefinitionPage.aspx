@@ -31,13 +31,13 @@
     </table>
   </Ctl:ContentUnitDefinitionRecordControl>
   <Ctl:ContentUnitTableControl runat="server" id="ContentUnitTableControl">
-    <h3>Content Units <asp:ImageButton id="ContentUnitAddButton" runat="server" CausesValidation="false" ImageUrl="../Shared/images/add-line.png" AlternateText="Add" ToolTip="Add two lines" /></h3>
+    <h3>Content Units <asp:ImageButton id="ContentUnitAddButton" runat="server" CausesValidation="false" ImageUrl="../Shared/images/new.png" AlternateText="Add" ToolTip="Add two lines" /></h3>
     <table class="tablePanel">
       <tr><th></th><th>Label</th><th>Content Type</th><th>Line Order</th></tr>
       <asp:Repeater id="ContentUnitTableControlRepeater" runat="server"><ItemTemplate>
         <Ctl:ContentUnitTableControlRow runat="server" id="ContentUnitTableControlRow">
           <tr>
-            <td><asp:ImageButton id="ContentUnitRowDeleteButton" runat="server" CausesValidation="false" ImageUrl="../Shared/images/delete-line.png" AlternateText="Delete" ToolTip="Delete this line" /></td>
+            <td><asp:ImageButton id="ContentUnitRowDeleteButton" runat="server" CausesValidation="false" ImageUrl="../Shared/images/delete.png" AlternateText="Delete" ToolTip="Delete this line" /></td>
             <td><asp:TextBox id="UnitLabel" runat="server" MaxLength="50" /></td>
             <td><asp:DropDownList id="ContentType1" runat="server" /></td>
             <td><asp:TextBox id="LineOrder" runat="server" Columns="4" /></td>

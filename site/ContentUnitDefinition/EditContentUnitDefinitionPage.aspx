@@ -33,7 +33,7 @@
   </Ctl:ContentUnitDefinitionRecordControl>
   <Ctl:ContentUnitTableControl runat="server" id="ContentUnitTableControl">
     <h3><asp:Literal id="ContentUnitTitle" runat="server" Text="Content Units" />
-        <asp:ImageButton id="ContentUnitAddButton" runat="server" CausesValidation="false" ImageUrl="../Shared/images/add-line.png" AlternateText="Add" ToolTip="Add two lines" /></h3>
+        <asp:ImageButton id="ContentUnitAddButton" runat="server" CausesValidation="false" ImageUrl="../Shared/images/new.png" AlternateText="Add" ToolTip="Add two lines" /></h3>
     <table class="tablePanel">
       <tr><th></th>
           <th><asp:LinkButton id="UnitLabelLabel" runat="server" CausesValidation="false" Text="Label" /></th>
@@ -42,7 +42,7 @@
       <asp:Repeater id="ContentUnitTableControlRepeater" runat="server"><ItemTemplate>
         <Ctl:ContentUnitTableControlRow runat="server" id="ContentUnitTableControlRow">
           <tr>
-            <td><asp:ImageButton id="ContentUnitRowDeleteButton" runat="server" CausesValidation="false" ImageUrl="../Shared/images/delete-line.png" AlternateText="Delete" ToolTip="Delete this line" /></td>
+            <td><asp:ImageButton id="ContentUnitRowDeleteButton" runat="server" CausesValidation="false" ImageUrl="../Shared/images/delete.png" AlternateText="Delete" ToolTip="Delete this line" /></td>
             <td><asp:TextBox id="UnitLabel" runat="server" MaxLength="50" /></td>
             <td><asp:DropDownList id="ContentType1" runat="server" /></td>
             <td><asp:TextBox id="LineOrder" runat="server" Columns="4" /></td>

@@ -34,15 +34,15 @@
   </Ctl:UsersRecordControl>
   <Ctl:UserRolesTableControl runat="server" id="UserRolesTableControl">
     <h2>User Roles
-      <asp:ImageButton id="UserRolesAddButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/add.svg" AlternateText="Add role" ToolTip="Add a role row" /></h2>
+      <asp:ImageButton id="UserRolesAddButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/new.png" AlternateText="Add role" ToolTip="Add a role row" /></h2>
     <table class="recordTable">
       <tr><th></th><th>Project</th><th>Role</th></tr>
       <asp:Repeater id="UserRolesTableControlRepeater" runat="server"><ItemTemplate>
         <Ctl:UserRolesTableControlRow runat="server" id="UserRolesTableControlRow">
       <tr>
-        <td><asp:ImageButton id="UserRolesRowDeleteButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/delete.svg" AlternateText="Delete" ToolTip="Delete this role row" /></td>
+        <td><asp:ImageButton id="UserRolesRowDeleteButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/delete.png" AlternateText="Delete" ToolTip="Delete this role row" /></td>
         <td><asp:DropDownList id="ProjectID" runat="server" />
-            <asp:ImageButton id="ProjectIDAddRecordLink" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/add.svg" RedirectUrl="../Projects/AddProjectsPage.aspx" AlternateText="+" ToolTip="Add a project" />
+            <asp:ImageButton id="ProjectIDAddRecordLink" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/new.png" RedirectUrl="../Projects/AddProjectsPage.aspx" AlternateText="+" ToolTip="Add a project" />
             <asp:RequiredFieldValidator id="ProjectIDRequiredFieldValidator" runat="server" ControlToValidate="ProjectID" InitialValue="--PLEASE_SELECT--" Display="Dynamic" Text="*" ErrorMessage="Please select a project for each role row." /></td>
         <td><asp:DropDownList id="RoleID" runat="server" />
             <asp:RequiredFieldValidator id="RoleIDRequiredFieldValidator" runat="server" ControlToValidate="RoleID" InitialValue="--PLEASE_SELECT--" Display="Dynamic" Text="*" ErrorMessage="Please select a role for each role row." /></td>

@@ -15,7 +15,7 @@
   <CMSPro:Menu id="MenuV" runat="server" />
   <Ctl:UsersRecordControl runat="server" id="UsersRecordControl">
     <h1><asp:Literal id="UsersTitle" runat="server" Text="User" />
-      <asp:ImageButton id="UsersDialogEditButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/edit.svg" AlternateText="Edit" ToolTip="Edit this user" /></h1>
+      <asp:ImageButton id="UsersDialogEditButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/edit.png" AlternateText="Edit" ToolTip="Edit this user" /></h1>
     <table class="recordForm">
       <tr><th><asp:Literal id="usernameLabel" runat="server" Text="User Name" /></th><td><asp:Literal id="UserName1" runat="server" /></td></tr>
       <tr><th><asp:Literal id="emailLabel" runat="server" Text="Email" /></th><td><asp:Literal id="email" runat="server" /></td></tr>

@@ -22,8 +22,8 @@
       <CMSPro:ThemeButton id="UsersSearchButton" runat="server" Text="Search" />
     </p>
     <p class="tableButtons">
-      <asp:ImageButton id="UsersNewButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/add.svg" AlternateText="New" ToolTip="Add a user" />
-      <asp:ImageButton id="UsersDeleteButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/delete.svg" AlternateText="Delete selected" ToolTip="Delete the checked users" />
+      <asp:ImageButton id="UsersNewButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/new.png" AlternateText="New" ToolTip="Add a user" />
+      <asp:ImageButton id="UsersDeleteButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/delete.png" AlternateText="Delete selected" ToolTip="Delete the checked users" />
     </p>
     <table class="recordTable">
       <tr>
@@ -38,9 +38,9 @@
       <tr>
         <td><asp:CheckBox id="UsersRecordRowSelection" runat="server" /></td>
         <td class="rowButtons">
-          <asp:ImageButton id="UsersRowViewButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/view.svg" AlternateText="View" ToolTip="View this user" />
-          <asp:ImageButton id="UsersRowEditButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/edit.svg" AlternateText="Edit" ToolTip="Edit this user" />
-          <asp:ImageButton id="UsersRowDeleteButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/delete.svg" AlternateText="Delete" ToolTip="Delete this user" />
+          <asp:ImageButton id="UsersRowViewButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/view.png" AlternateText="View" ToolTip="View this user" />
+          <asp:ImageButton id="UsersRowEditButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/edit.png" AlternateText="Edit" ToolTip="Edit this user" />
+          <asp:ImageButton id="UsersRowDeleteButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/delete.png" AlternateText="Delete" ToolTip="Delete this user" />
         </td>
         <td><asp:Literal id="email" runat="server" /></td>
         <td><asp:Literal id="fullname" runat="server" /></td>
