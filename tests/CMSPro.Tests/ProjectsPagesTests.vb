@@ -136,6 +136,19 @@ Public Class ProjectsPagesTests
     End Sub
 
     <Fact>
+    Public Sub ADeleteOfAProjectWithSectionsIsRefusedAndKeepsTheRow()
+        Dim web As WebSession = Admin()
+        Dim id As String = NewProject("Still Has Sections")
+        _site.Scalar("INSERT INTO ContentSections (SectionName, ProjectID, ContentOwner) VALUES ('Kept Section', " & id & ", 1)")
+        web.Get("Projects/ShowProjectsTablePage.aspx")
+        Dim buttons As List(Of String) = web.FieldNames("ProjectsRowDeleteButton")
+        web.Submit(buttons.FindLast(Function(b) web.Html.IndexOf(b) < web.Html.IndexOf("Still Has Sections")) & ".x", "1")
+        Assert.Matches("alert\(""[^""]*FOREIGN KEY constraint failed""\)", web.Html)
+        Assert.Contains("Still Has Sections", web.Html)
+        Assert.Equal("1", _site.Scalar("SELECT COUNT(*) FROM Projects WHERE ProjectID = " & id))
+    End Sub
+
+    <Fact>
     Public Sub OnlyAdministratorsAddOrDeleteProjects()
         Dim web As WebSession = _site.NewSession()
         web.SignIn("manager", "manager")

@@ -126,7 +126,7 @@ Namespace BaseClasses.Utils
         Private Shared Function OpenConnection(ByVal connectionName As String) As SqliteConnection
             Dim conn As New SqliteConnection(GetConnectionString(connectionName))
             conn.Open()
-            Using cmd As New SqliteCommand("PRAGMA busy_timeout = 15000;", conn)
+            Using cmd As New SqliteCommand("PRAGMA busy_timeout = 15000; PRAGMA foreign_keys = ON;", conn)
                 cmd.ExecuteNonQuery()
             End Using
             Return conn
