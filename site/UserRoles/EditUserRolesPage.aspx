@@ -21,7 +21,7 @@
         <th><asp:Literal id="UserIDLabel" runat="server" Text="User" /></th>
         <td>
           <asp:DropDownList id="UserId1" runat="server" />
-          <asp:ImageButton id="UserId1AddRecordLink" runat="server" CausesValidation="false" RedirectUrl="../users/AddUsersPage.aspx" AlternateText="+" ToolTip="Add a user" />
+          <asp:ImageButton id="UserId1AddRecordLink" runat="server" CausesValidation="false" RedirectUrl="../users/AddUsersPage.aspx" ImageUrl="~/Shared/images/new.png" AlternateText="+" ToolTip="Add a user" />
           <asp:RequiredFieldValidator id="UserId1RequiredFieldValidator" runat="server" ControlToValidate="UserId1" InitialValue="--PLEASE_SELECT--" Display="Dynamic" Text="*" ErrorMessage="Please select a user." />
         </td>
       </tr>
@@ -36,7 +36,7 @@
         <th><asp:Literal id="ProjectIDLabel" runat="server" Text="Project" /></th>
         <td>
           <asp:DropDownList id="ProjectID" runat="server" />
-          <asp:ImageButton id="ProjectIDAddRecordLink" runat="server" CausesValidation="false" RedirectUrl="../Projects/AddProjectsPage.aspx" AlternateText="+" ToolTip="Add a project" />
+          <asp:ImageButton id="ProjectIDAddRecordLink" runat="server" CausesValidation="false" RedirectUrl="../Projects/AddProjectsPage.aspx" ImageUrl="~/Shared/images/new.png" AlternateText="+" ToolTip="Add a project" />
           <asp:RequiredFieldValidator id="ProjectIDRequiredFieldValidator" runat="server" ControlToValidate="ProjectID" InitialValue="--PLEASE_SELECT--" Display="Dynamic" Text="*" ErrorMessage="Please select a project." />
         </td>
       </tr>

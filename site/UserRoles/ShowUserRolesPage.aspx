@@ -15,7 +15,7 @@
   <Ctl:UserRolesRecordControl id="UserRolesRecordControl" runat="server">
     <h1>
       <asp:Literal id="UserRolesTitle" runat="server" Text="User Role" />
-      <asp:ImageButton id="UserRolesDialogEditButton" runat="server" CausesValidation="false" AlternateText="Edit" ToolTip="Edit this user role" />
+      <asp:ImageButton id="UserRolesDialogEditButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/edit.png" AlternateText="Edit" ToolTip="Edit this user role" />
     </h1>
     <table class="record">
       <tr>

@@ -16,7 +16,7 @@
   <Ctl:UserRolesTableControl id="UserRolesTableControl" runat="server">
     <h1>User Roles</h1>
     <p>
-      <asp:ImageButton id="UserRolesNewButton" runat="server" CausesValidation="false" AlternateText="New" ToolTip="Add a user role" />
+      <asp:ImageButton id="UserRolesNewButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/new.png" AlternateText="New" ToolTip="Add a user role" />
       <CMSPro:Pagination id="UserRolesPagination" runat="server" />
     </p>
     <table class="list">
@@ -30,10 +30,10 @@
         <Ctl:UserRolesTableControlRow id="UserRolesTableControlRow" runat="server">
           <tr>
             <td>
-              <asp:ImageButton id="UserRolesRowViewButton" runat="server" CausesValidation="false" AlternateText="View" ToolTip="View this user role" />
-              <asp:ImageButton id="UserRolesRowEditButton" runat="server" CausesValidation="false" AlternateText="Edit" ToolTip="Edit this user role" />
-              <asp:ImageButton id="UserRolesRowCopyButton" runat="server" CausesValidation="false" AlternateText="Copy" ToolTip="Copy this user role" />
-              <asp:ImageButton id="UserRolesRowDeleteButton" runat="server" CausesValidation="false" AlternateText="Delete" ToolTip="Delete this user role" />
+              <asp:ImageButton id="UserRolesRowViewButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/view.png" AlternateText="View" ToolTip="View this user role" />
+              <asp:ImageButton id="UserRolesRowEditButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/edit.png" AlternateText="Edit" ToolTip="Edit this user role" />
+              <asp:ImageButton id="UserRolesRowCopyButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/copy.png" AlternateText="Copy" ToolTip="Copy this user role" />
+              <asp:ImageButton id="UserRolesRowDeleteButton" runat="server" CausesValidation="false" ImageUrl="~/Shared/images/delete.png" AlternateText="Delete" ToolTip="Delete this user role" />
             </td>
             <td><asp:LinkButton id="UserId1" runat="server" CausesValidation="false" ToolTip="View this user" /></td>
             <td><asp:Literal id="RoleID" runat="server" /></td>
