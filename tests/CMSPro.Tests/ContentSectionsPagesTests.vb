@@ -100,6 +100,18 @@ Public Class ContentSectionsPagesTests
     End Sub
 
     <Fact>
+    Public Sub ALongNameWithAnAmpersandIsEncodedOnceOnTheListAndTheView()
+        NewSection("Reports & statements" & New String("x"c, 100))
+        Dim s As WebSession = SignedIn("admin")
+        Dim html As String = Search(s, "Reports & statements")
+        Assert.Contains(">Reports &amp; statementsxxx", html)
+        Assert.DoesNotContain("&amp;amp;", html)
+        html = s.ClickImage("ContentSectionsRowViewButton")
+        Assert.Contains(">Reports &amp; statementsxxx", html)
+        Assert.DoesNotContain("&amp;amp;", html)
+    End Sub
+
+    <Fact>
     Public Sub DeleteRemovesTheRow()
         Dim id As String = NewSection("Issue6 Delete Me")
         Dim s As WebSession = SignedIn("admin")

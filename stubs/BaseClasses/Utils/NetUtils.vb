@@ -7,7 +7,8 @@ Namespace BaseClasses.Utils
         ''' <summary>HTML-encodes text for display; line breaks become &lt;br/&gt;.</summary>
         Public Shared Function EncodeStringForHtmlDisplay(ByVal s As String) As String
             If s Is Nothing Then Return ""
-            Dim encoded As String = HttpUtility.HtmlEncode(s)
+            ' Its callers encode the value first: decoding before encoding leaves that as it is.
+            Dim encoded As String = HttpUtility.HtmlEncode(HttpUtility.HtmlDecode(s))
             Return encoded.Replace(vbCrLf, "<br/>").Replace(vbLf, "<br/>").Replace(vbCr, "<br/>")
         End Function
     End Class
