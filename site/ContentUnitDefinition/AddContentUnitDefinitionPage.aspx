@@ -17,9 +17,11 @@
     <h2><asp:Literal id="ContentUnitDefinitionTitle" runat="server" Text="Add Content Unit Definition" /></h2>
     <table class="recordPanel">
       <tr><th><asp:Literal id="ContentSectionLabel" runat="server" Text="Content Section" /></th>
-          <td><asp:DropDownList id="ContentSection" runat="server" /></td></tr>
+          <td><asp:DropDownList id="ContentSection" runat="server" />
+            <asp:RequiredFieldValidator id="ContentSectionRequired" runat="server" ControlToValidate="ContentSection" InitialValue="--PLEASE_SELECT--" Display="Dynamic" Text="*" ErrorMessage="Content Section is required." /></td></tr>
       <tr><th><asp:Literal id="ContentUnitDescriptionLabel" runat="server" Text="Description" /></th>
-          <td><asp:TextBox id="ContentUnitDescription" runat="server" MaxLength="255" Columns="50" /></td></tr>
+          <td><asp:TextBox id="ContentUnitDescription" runat="server" MaxLength="255" Columns="50" />
+            <asp:RequiredFieldValidator id="ContentUnitDescriptionRequired" runat="server" ControlToValidate="ContentUnitDescription" Display="Dynamic" Text="*" ErrorMessage="Description is required." /></td></tr>
       <tr><th><asp:Literal id="ContentUnitTypeLabel" runat="server" Text="Content Unit Type" /></th>
           <td><asp:DropDownList id="ContentUnitType" runat="server" AutoPostBack="true" /></td></tr>
       <tr><th><asp:Literal id="IndexPageLocationLabel" runat="server" Text="Index Page" /></th>

@@ -82,6 +82,41 @@ Public Class ContentUnitDefinitionPagesTests
         Assert.Equal("Title,Picture", _site.Scalar(units))
     End Sub
 
+    ' The lines of a definition as label/type/order, in line order.
+    Private Function Lines(ByVal id As String) As String
+        Return _site.Scalar("SELECT group_concat(UnitLabel || '/' || ContentType || '/' || LineOrder) FROM (SELECT * FROM ContentUnit WHERE ContentUnitDefinitionID = " & id & " ORDER BY LineOrder)")
+    End Function
+
+    <Fact>
+    Public Sub AddOfAListChosenBeforeItsLinesSavesTheHeldFirstLine()
+        Dim web As WebSession = SignedIn()
+        web.Get("ContentUnitDefinition/AddContentUnitDefinitionPage.aspx")
+        web.Submit("__EVENTTARGET", web.FieldName("ContentUnitType"), "__EVENTARGUMENT", "", web.FieldName("ContentUnitType"), "2")
+        web.ClickImage("ContentUnitAddButton")
+        Dim labels As List(Of String) = web.FieldNames("UnitLabel")
+        Dim fields As String() = {web.FieldName("ContentSection"), "2", web.FieldName("IndexPageLocation"), "i.aspx", web.FieldName("StoryPageLocation"), "s.aspx",
+                                  labels(0), "Title", labels(1), "Teaser", web.FieldNames("ContentType1")(1), "2"}
+        ClickThemeButton(web, "SaveButton", fields.Concat({web.FieldName("ContentUnitDescription"), ""}).ToArray())
+        Assert.Contains("Description is required.", web.Html)
+        ClickThemeButton(web, "SaveButton", fields.Concat({web.FieldName("ContentUnitDescription"), "CUD held add"}).ToArray())
+        Dim id As String = _site.Scalar("SELECT ContentUnitDefinitionID FROM ContentUnitDefinition WHERE ContentUnitDescription = 'CUD held add'")
+        Assert.NotNull(id)
+        Assert.Equal("Title/1/1,Teaser/2/2", Lines(id))
+    End Sub
+
+    <Fact>
+    Public Sub EditOfAListHoldsTheStoredFirstLineAndNumbersTheAddedOne()
+        Dim id As String = NewListDefinition("CUD held edit")
+        Dim web As WebSession = SignedIn()
+        web.Get("ContentUnitDefinition/EditContentUnitDefinitionPage.aspx?ContentUnitDefinition=" & id)
+        web.ClickImage("ContentUnitAddButton")
+        ClickThemeButton(web, "SaveButton", web.FieldName("ContentUnitDescription"), "")
+        Assert.Contains("Description is required.", web.Html)
+        ClickThemeButton(web, "SaveButton", web.FieldName("ContentUnitDescription"), "CUD held edit",
+                         web.FieldNames("UnitLabel")(0), "Link", web.FieldNames("ContentType1")(0), "4")
+        Assert.Equal("Title/1/1,Teaser/2/2,Picture/5/3,Link/4/4", Lines(id))
+    End Sub
+
     <Fact>
     Public Sub GenerateCodeOfADefinitionEndsOnTheRegisterPage()
         Dim id As String = NewListDefinition("CUD generate")

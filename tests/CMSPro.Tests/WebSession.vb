@@ -50,7 +50,7 @@ Public Class WebSession
         Dim values As New Dictionary(Of String, String)
         For Each m As Match In Regex.Matches(Html, "<input\b(?:[^>""']|""[^""]*""|'[^']*')*>", RegexOptions.IgnoreCase)
             Dim a As Dictionary(Of String, String) = Attributes(m.Value)
-            If Not a.ContainsKey("name") Then Continue For
+            If Not a.ContainsKey("name") OrElse a.ContainsKey("disabled") Then Continue For
             Dim type As String = If(a.ContainsKey("type"), a("type").ToLowerInvariant(), "text")
             Select Case type
                 Case "submit", "image", "button", "reset", "file"

@@ -54,6 +54,9 @@ Partial Public Class EditContentUnitDefinitionPage
     End Sub
 
     Private Sub SaveButton_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        If Not Me.IsValid Then
+            Return
+        End If
         Dim url As String = "EditContentUnitDefinitionPage.aspx?ContentUnitDefinition={ContentUnitDefinitionRecordControl:FV:ContentUnitDefinitionID}"
         Dim shouldRedirect As Boolean = True
         Try

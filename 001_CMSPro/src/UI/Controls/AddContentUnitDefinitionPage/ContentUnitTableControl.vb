@@ -21,7 +21,7 @@ Public Class ContentUnitTableControl
 
         Dim contentType As String = CType(Page.FindControl("ContentUnitType"), System.Web.UI.WebControls.DropDownList).Text
         ' For unit type 2, the first line is held fixed. A lone row is forced to content type 1
-        ' with order 1. With more rows, row 0 is only disabled, keeping its current values.
+        ' with order 1. With more rows, row 0 is held the same way.
         If contentType = "2" Then
             If Not IsNothing(ctRows) AndAlso ctRows.Length = 1 Then
                 Dim myRow As ContentUnitTableControlRow = ctRows(ctRows.Length - 1)
@@ -35,7 +35,9 @@ Public Class ContentUnitTableControl
                 myRow.LineOrder.Text = CStr(ctRows.Length)
 
                 myRow = ctRows(0)
+                myRow.ContentType1.SelectedValue = "1"
                 myRow.ContentType1.Enabled = False
+                myRow.LineOrder.Text = "1"
                 myRow.LineOrder.Enabled = False
             End If
         Else

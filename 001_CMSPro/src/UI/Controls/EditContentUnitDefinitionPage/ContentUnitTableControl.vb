@@ -74,15 +74,18 @@ Namespace UI.Controls.EditContentUnitDefinitionPage
                     End With
                     ' General case code for many records - maintain current logic of relying on sorting
                 ElseIf recControls.Length > 1 Then
+                    ' New rows go ahead of the stored ones: the first stored row is the held line.
+                    Dim firstStored As Integer = Math.Max(0, Array.FindIndex(recControls, Function(r) Not r.IsNewRecord))
                     ' The last row always gets a line order equal to the row count, e.g. four rows
                     ' give "4". This overwrites whatever was shown there on every render.
-                    With recControls(recControls.Length - 1)
+                    ' An added row, which stands just ahead of the stored ones, is that last row.
+                    With recControls(If(firstStored > 0, firstStored - 1, recControls.Length - 1))
                         .LineOrder.Text = recControls.Length
                     End With
 
                     ' Only the first row is locked. This relies on sorting to keep line order 1 in
                     ' that position.
-                    With recControls(0)
+                    With recControls(firstStored)
                         .ContentType1.Enabled = False
                         .LineOrder.Enabled = False
                     End With
