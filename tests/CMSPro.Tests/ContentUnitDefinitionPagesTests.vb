@@ -25,6 +25,11 @@ Public Class ContentUnitDefinitionPagesTests
         web.Submit(all.ToArray())
     End Sub
 
+    ' The lines of a definition as label/type/order, in line order.
+    Private Function Lines(ByVal id As String) As String
+        Return _site.Scalar("SELECT group_concat(UnitLabel || '/' || ContentType || '/' || LineOrder) FROM (SELECT * FROM ContentUnit WHERE ContentUnitDefinitionID = " & id & " ORDER BY LineOrder)")
+    End Function
+
     <Fact>
     Public Sub AddStoresAListDefinitionAndThenItsRowsInLineOrder()
         Dim web As WebSession = SignedIn()
@@ -46,7 +51,7 @@ Public Class ContentUnitDefinitionPagesTests
         Dim id As String = _site.Scalar("SELECT ContentUnitDefinitionID FROM ContentUnitDefinition WHERE ContentUnitDescription = 'CUD add list' AND ContentUnitType = 2")
         Assert.NotNull(id)
         Assert.EndsWith("/ContentUnitDefinition/EditContentUnitDefinitionPage.aspx?ContentUnitDefinition=" & id, web.Url.ToString())
-        Assert.Equal("Title/1,Teaser/2,Picture/5", _site.Scalar("SELECT group_concat(UnitLabel || '/' || ContentType) FROM (SELECT * FROM ContentUnit WHERE ContentUnitDefinitionID = " & id & " ORDER BY LineOrder)"))
+        Assert.Equal("Title/1/1,Teaser/2/2,Picture/5/3", Lines(id))
     End Sub
 
     <Fact>
@@ -75,17 +80,11 @@ Public Class ContentUnitDefinitionPagesTests
         web.Get("ContentUnitDefinition/EditContentUnitDefinitionPage.aspx?ContentUnitDefinition=" & id)
         Assert.Contains("A list containing multiple units of content", web.Html)
         web.Submit(web.FieldNames("ContentUnitRowDeleteButton")(1) & ".x", "1")
-        Dim units As String = "SELECT group_concat(UnitLabel) FROM (SELECT * FROM ContentUnit WHERE ContentUnitDefinitionID = " & id & " ORDER BY LineOrder)"
-        Assert.Equal("Title,Teaser,Picture", _site.Scalar(units))
+        Assert.Equal("Title/1/1,Teaser/2/2,Picture/5/3", Lines(id))
         ClickThemeButton(web, "SaveButton", web.FieldName("ContentUnitDescription"), "CUD edited")
         Assert.Equal("CUD edited", _site.Scalar("SELECT ContentUnitDescription FROM ContentUnitDefinition WHERE ContentUnitDefinitionID = " & id))
-        Assert.Equal("Title,Picture", _site.Scalar(units))
+        Assert.Equal("Title/1/1,Picture/5/3", Lines(id))
     End Sub
-
-    ' The lines of a definition as label/type/order, in line order.
-    Private Function Lines(ByVal id As String) As String
-        Return _site.Scalar("SELECT group_concat(UnitLabel || '/' || ContentType || '/' || LineOrder) FROM (SELECT * FROM ContentUnit WHERE ContentUnitDefinitionID = " & id & " ORDER BY LineOrder)")
-    End Function
 
     <Fact>
     Public Sub AddOfAListChosenBeforeItsLinesSavesTheHeldFirstLine()
