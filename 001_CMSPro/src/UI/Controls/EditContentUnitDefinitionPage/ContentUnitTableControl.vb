@@ -78,7 +78,7 @@ Namespace UI.Controls.EditContentUnitDefinitionPage
                     Dim firstStored As Integer = Math.Max(0, Array.FindIndex(recControls, Function(r) Not r.IsNewRecord))
                     ' The last row always gets a line order equal to the row count, e.g. four rows
                     ' give "4". This overwrites whatever was shown there on every render.
-                    ' An added row, which stands just ahead of the stored ones, is that last row.
+                    ' When a row was added, that row is numbered instead: it stands just ahead of the stored ones.
                     With recControls(If(firstStored > 0, firstStored - 1, recControls.Length - 1))
                         .LineOrder.Text = recControls.Length
                     End With
