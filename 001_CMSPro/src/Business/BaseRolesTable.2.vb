@@ -371,8 +371,8 @@ Public Class BaseRolesTable
     End Sub
 
     ''' <summary>
-    ''' Existence is judged only by whether the lookup throws. Any exception from GetRecord gives
-    ''' False, whatever its cause, so a failed connection reads the same as a missing row.
+    ''' Existence is judged only by whether the lookup throws. A database error from GetRecord is
+    ''' passed on to the caller; any other exception gives False.
     ''' </summary>
     Public Shared Overloads Function DoesRecordExist(ByVal kv As BaseClasses.Data.KeyValue) As Boolean
 
@@ -381,6 +381,10 @@ Public Class BaseRolesTable
         Try
 
             Dim t As RolesRecord = GetRecord(kv, False)
+
+        Catch e As System.Data.Common.DbException
+
+            Throw
 
         Catch e As Exception
 
