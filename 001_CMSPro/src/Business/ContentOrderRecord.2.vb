@@ -587,12 +587,14 @@ Public Class BaseContentOrderTable
 
         Dim returnVal As Boolean = True
 
-        ' Any exception from GetRecord, including one not caused by a missing row, makes this
-        ' return False.
+        ' A database error from GetRecord, such as a lost connection or timeout, is passed on to
+        ' the caller; any other exception makes this return False.
         Try
             ' Attempt to load the Record
             GetRecord(kv, False)
 
+        Catch ex As System.Data.Common.DbException
+            Throw
         Catch ex As Exception
             returnVal = False
         End Try
