@@ -139,7 +139,7 @@ Public Class BaseApplicationMenuControl
         For Each ctl2 As System.Web.UI.Control In arrList
             ' The remaining controls then run in tree order, each receiving the URL as changed by
             ' the previous one.
-            If foundControlsList.IndexOf(ctl2.ID) < 0 Then
+            If foundControlsList.IndexOf(ctl2.UniqueID) < 0 Then
                 If TypeOf ctl2 Is BaseApplicationRecordControl Then
                     currentRedirectUrl = CType(ctl2, BaseApplicationRecordControl).ModifyRedirectUrl( _
                         currentRedirectUrl, currentRedirectArgument, bEncrypt)
