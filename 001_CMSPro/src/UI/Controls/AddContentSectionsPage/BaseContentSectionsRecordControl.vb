@@ -364,13 +364,13 @@ Public Class BaseContentSectionsRecordControl
             isAdded = False
 
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not (index = 0) Then
-                Dim regex1 As New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                Dim regex1 As New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If regex1.IsMatch(resultItem) Then
                     index = regex1.Match(resultItem).Index
                     isFound = True
                 End If
                 If resultItem(index).ToString() <> " " Then
-                    Dim regex2 As New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                    Dim regex2 As New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If regex2.IsMatch(resultItem) Then
                         index = regex2.Match(resultItem).Index
                         isFound = True
@@ -382,7 +382,7 @@ Public Class BaseContentSectionsRecordControl
             ' (index 0).
             If index = 0 Or isFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim regex3 As New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                    Dim regex3 As New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regex3.IsMatch(resultItem) Then
                         index = regex3.Match(resultItem).Index
                         isFound = True
@@ -407,7 +407,7 @@ Public Class BaseContentSectionsRecordControl
                     If Len(resultItem) <= columnLength Then
                         itemToAdd = resultItem
                     ElseIf index + Len(prefixText) = columnLength Then
-                        itemToAdd = "..." & resultItem.Substring(index - columnLength, index)
+                        itemToAdd = resultItem.Substring(0, columnLength) & "..."
                     ElseIf Len(resultItem) - index < middleLength Then
                         itemToAdd = "..." & resultItem.Substring(Len(resultItem) - columnLength)
                     ElseIf index <= middleLength Then
