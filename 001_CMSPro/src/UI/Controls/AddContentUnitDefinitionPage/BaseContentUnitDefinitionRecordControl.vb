@@ -546,7 +546,7 @@ End Sub
                     ' position.
                     actualResultString = resultItem
                  ElseIf foundStringIndex + Len(prefixText) = columnLength Then
-                    actualResultString = "..." & resultItem.Substring(foundStringIndex - columnLength, foundStringIndex)
+                    actualResultString = resultItem.Substring(0, columnLength) + "..."
                 ElseIf Len(resultItem) - foundStringIndex < halfOfColumnLength Then
                     ' When the match lies in the last half-column of the text, the final
                     ' columnLength characters are shown.
