@@ -442,14 +442,14 @@ Public Class BaseProjectsRecordControl
 
         Dim regEx As Regex
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And indexOfPrefixText <> 0 Then
-            regEx = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+            regEx = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If regEx.IsMatch(resultItem) Then
                 indexOfPrefixText = regEx.Match(resultItem).Index
                 matchFound = True
             End If
             ' Make sure that we are not already at the beggining of the word
             If resultItem.Chars(indexOfPrefixText).ToString() <> " " Then
-                regEx = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                regEx = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If regEx.IsMatch(resultItem) Then
                     indexOfPrefixText = regEx.Match(resultItem).Index
                     matchFound = True
@@ -462,7 +462,7 @@ Public Class BaseProjectsRecordControl
         If indexOfPrefixText = 0 Or matchFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                 Dim matchBOFRegEx As Regex
-                matchBOFRegEx = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                matchBOFRegEx = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
                     If matchBOFRegEx.IsMatch(resultItem) Then
                         indexOfPrefixText = matchBOFRegEx.Match(resultItem).Index
@@ -494,9 +494,9 @@ Public Class BaseProjectsRecordControl
                 If Len(resultItem) <= columnLength Then
                     result = resultItem
                 ElseIf indexOfPrefixText + Len(prefixText) = columnLength Then
-                    result = "..." & resultItem.Substring(indexOfPrefixText - columnLength, indexOfPrefixText)
+                    result = resultItem.Substring(0, columnLength) & "..."
                 ElseIf Len(resultItem) - indexOfPrefixText < numberOfChars Then
-                    result = "..." & resultItem.Substring(Len(resultItem) - columnLength, Len(resultItem))
+                    result = "..." & resultItem.Substring(Len(resultItem) - columnLength, columnLength)
                 ElseIf indexOfPrefixText <= numberOfChars Then
                     result = resultItem.Substring(0, columnLength) & "..."
                 Else
