@@ -463,7 +463,7 @@ Public Class BaseUserRolesRecordControl
     ' Holds value stating that the input search string was found at the beginning of a word
     Dim isWordFound As Boolean = false
     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not strIndexOf = 0 Then
-      Dim regex As Regex = New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+      Dim regex As Regex = New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
       If regex.IsMatch(resultItem) Then
         strIndexOf = regex.Match(resultItem).Index
         ' Setting the value stating that the match was found in the beginning of a word
@@ -471,7 +471,7 @@ Public Class BaseUserRolesRecordControl
       End If
       
       If resultItem(strIndexOf).ToString() <> " " Then
-        Dim regex1 As Regex = New Regex("\\" & "S*" + AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+        Dim regex1 As Regex = New Regex("\" & "S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
         If regex1.IsMatch(resultItem) Then
           strIndexOf = regex1.Match(resultItem).Index
           ' Setting the value stating that the match was found in the beginning of a word
@@ -515,10 +515,10 @@ Public Class BaseUserRolesRecordControl
           resultStr = resultItem
         Else
           If strIndexOf + Len(prefixText) = columnLength Then
-            resultStr = "..." & resultItem.Substring(strIndexOf - columnLength, strIndexOf)
+            resultStr = resultItem.Substring(0, columnLength) & "..."
           Else
             If Len(resultItem) - strIndexOf < tempLength Then
-              resultStr = "..." & resultItem.Substring(Len(resultItem) - columnLength, Len(resultItem))
+              resultStr = "..." & resultItem.Substring(Len(resultItem) - columnLength, columnLength)
             Else
               If strIndexOf <= tempLength Then
                 resultStr = resultItem.Substring(0, columnLength) & "..."
