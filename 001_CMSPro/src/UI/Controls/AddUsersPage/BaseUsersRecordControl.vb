@@ -267,7 +267,7 @@ Public Class BaseUsersRecordControl
 
         If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not valueCharacterIndex = 0 Then
 
-            Dim regExStartingMatch As New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+            Dim regExStartingMatch As New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If regExStartingMatch.IsMatch(resultItem) Then
                 valueCharacterIndex = regExStartingMatch.Match(resultItem).Index
                 isMatchAtWordStarting = True
@@ -275,7 +275,7 @@ Public Class BaseUsersRecordControl
 
             If resultItem.Chars(valueCharacterIndex).ToString <> Global.Microsoft.VisualBasic.ChrW(32) Then
 
-                regExStartingMatch = New Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                regExStartingMatch = New Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If regExStartingMatch.IsMatch(resultItem) Then
                     valueCharacterIndex = regExStartingMatch.Match(resultItem).Index
                     isMatchAtWordStarting = True
@@ -289,7 +289,7 @@ Public Class BaseUsersRecordControl
             Dim regHavingSpace As Regex
             If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
 
-                regHavingSpace = New Regex("\\S*" + prefixText, RegexOptions.IgnoreCase)
+                regHavingSpace = New Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
 
                     If regHavingSpace.IsMatch(resultItem) Then
@@ -318,7 +318,7 @@ Public Class BaseUsersRecordControl
                 If Len(resultItem) <= columnLength Then
                     formattedText = resultItem
                 ElseIf valueCharacterIndex + Len(prefixText) = columnLength Then
-                    formattedText = "..." + resultItem.Substring(valueCharacterIndex - columnLength, valueCharacterIndex)
+                    formattedText = resultItem.Substring(0, columnLength) + "..."
                 ElseIf (Len(resultItem) - valueCharacterIndex) < middleValue Then
                     formattedText = "..." + resultItem.Substring(Len(resultItem) - columnLength, columnLength)
                 ElseIf valueCharacterIndex <= middleValue Then
