@@ -355,7 +355,7 @@ Public Class BaseContentSectionsRecordControl
 				If Len(resultItem) <= columnLength Then
 					result = resultItem
 				ElseIf (replaceWordStartIndex + Len(prefixText)) = columnLength Then
-					result = "..." & resultItem.Substring(replaceWordStartIndex - columnLength, replaceWordStartIndex)
+					result = resultItem.Substring(0, columnLength) & "..."
 				ElseIf (Len(resultItem) - replaceWordStartIndex) < halfColumnLength Then
 					result = "..." & resultItem.Substring(Len(resultItem) - columnLength, columnLength)
 				ElseIf replaceWordStartIndex <= halfColumnLength Then
