@@ -358,7 +358,7 @@ Public Class BaseContentUnitTableControl
 					If (Len(resultItem) <=  columnLength) Then					
 						 formattedResult = resultItem
 					ElseIf ((positionOfSearchString + Len(prefixText)) = columnLength) Then
-						 formattedResult = "..." + resultItem.Substring(positionOfSearchString - columnLength, positionOfSearchString)
+						 formattedResult = resultItem.Substring(0, columnLength) + "..."
 					ElseIf ((Len(resultItem) - positionOfSearchString) < tempColLength) Then
 						 formattedResult = "..." + resultItem.Substring(Len(resultItem) - columnLength, columnLength)
 					ElseIf(positionOfSearchString <= tempColLength) Then
