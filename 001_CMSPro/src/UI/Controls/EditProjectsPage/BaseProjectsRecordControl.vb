@@ -315,7 +315,7 @@ Public Class BaseProjectsRecordControl
 									newResultItem = resultItem
 								Else
 									If startingIndex + Len(prefixText) = columnLength Then
-										newResultItem = "..." + resultItem.Substring(startingIndex - columnLength, startingIndex)
+										newResultItem = resultItem.Substring(0, columnLength) + "..."
 									Else
 									
 										If Len(resultItem) - startingIndex < halfColumnLength
