@@ -345,7 +345,7 @@ Public Class BaseUserRolesRecordControl
                 ' "...", 20 in all.
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                     
-                    Dim wordsEqualToPrefixText As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                    Dim wordsEqualToPrefixText As Regex = New Regex("\S*" & prefixText, RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso (wordsEqualToPrefixText.IsMatch(resultItem)) Then
                         beginIndex = wordsEqualToPrefixText.Match(resultItem).Index
                         recHasWordsThatStartWithSearchString = True
@@ -373,7 +373,7 @@ Public Class BaseUserRolesRecordControl
                         formattedText = resultItem
                         ' create elision at beginning
                     ElseIf beginIndex + Len(prefixText) = columnLength Then
-                        formattedText = "..." & resultItem.Substring(beginIndex - columnLength, beginIndex)
+                        formattedText = resultItem.Substring(0, columnLength) & "..."
                         ' create elision at end
                     ElseIf (Len(resultItem) - beginIndex) < MidLen Then
                         formattedText = "..." & resultItem.Substring(Len(resultItem) - columnLength, columnLength)
