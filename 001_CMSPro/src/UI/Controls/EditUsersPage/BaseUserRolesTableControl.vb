@@ -495,7 +495,7 @@ CMSPro.Business.UserRolesTable.Instance.InnerFilter = Nothing
                     resultString = resultItem
                 
                 ElseIf index + Len(prefixText) = columnLength Then
-                    resultString = "..." & resultItem.Substring(index - columnLength, index)	
+                    resultString = resultItem.Substring(0, columnLength) & "..."
                     
                 ElseIf Len(resultItem) - index < searchTextLength Then 
                     resultString = "..." & resultItem.Substring(Len(resultItem) - columnLength, columnLength)
