@@ -499,13 +499,13 @@ Public Class BaseUsersRecordControl
         'in the displayed matched string
         Dim matchWordStartingWithPrefixText, matchSpacesInWordStartingWithPrefixText As Regex
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And startIndex <> 0 Then
-            matchWordStartingWithPrefixText = New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+            matchWordStartingWithPrefixText = New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If matchWordStartingWithPrefixText.IsMatch(resultItem) Then
                 startIndex = matchWordStartingWithPrefixText.Match(resultItem).Index
                 updateStartIndex = True
             End If
             If resultItem(startIndex).ToString()<> " " Then
-                matchSpacesInWordStartingWithPrefixText = New Regex("\\S*"+ AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                matchSpacesInWordStartingWithPrefixText = New Regex("\S*"+ AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If matchSpacesInWordStartingWithPrefixText.IsMatch(resultItem) Then
                     startIndex = matchSpacesInWordStartingWithPrefixText.Match(resultItem).Index
                     updateStartIndex = True
@@ -516,7 +516,7 @@ Public Class BaseUsersRecordControl
         If startIndex = 0 Or updateStartIndex Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                 'We Match the WhiteSpaces between successive words until the Next string starting with desired prefix is found or End of string is reached
-                Dim matchRestOfWordsTillEndOfString As Regex = New Regex("\\S*"+ prefixText , RegexOptions.IgnoreCase)
+                Dim matchRestOfWordsTillEndOfString As Regex = New Regex("\S*"+ Regex.Escape(prefixText) , RegexOptions.IgnoreCase)
              If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Andalso matchRestOfWordsTillEndOfString.IsMatch(resultItem) Then
                 startIndex = matchRestOfWordsTillEndOfString.Match(resultItem).Index
                 updateStartIndex = True
@@ -541,7 +541,7 @@ Public Class BaseUsersRecordControl
                     formatString = resultItem
                 Else
                     If (startIndex + Len(prefixText)) = columnLength Then
-                        formatString = "..." + resultItem.Substring((startIndex - columnLength), startIndex)
+                        formatString = resultItem.Substring(0, columnLength) + "..."
                     Else
                         If (Len(resultItem) - startIndex) < displayFromMiddleOfMatchedString Then
                             formatString = "..." + resultItem.Substring(Len(resultItem) - columnLength, columnLength)
