@@ -303,7 +303,7 @@ Public Class BaseContentSectionsRecordControl
         ' In word-start mode, the separator pattern is searched only when the prefix is not
         ' already at index 0.
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not hasMatch = 0 Then
-            Dim RegExp As New Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Dim RegExp As New Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
             If RegExp.IsMatch(resultItem) Then
                 hasMatch = RegExp.Match(resultItem).Index
                 isMatchFound = True
@@ -312,7 +312,7 @@ Public Class BaseContentSectionsRecordControl
             ' Check if there are any matches where a whole word is typed in, only find matches where last word contains
             ' the search string
             If resultItem(hasMatch).ToString() <> " " Then
-                Dim RegExp2 As New Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim RegExp2 As New Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If RegExp2.IsMatch(resultItem) Then
                     hasMatch = RegExp2.Match(resultItem).Index
                     isMatchFound = True
@@ -352,9 +352,9 @@ Public Class BaseContentSectionsRecordControl
                 If Len(resultItem) <= columnLength Then
                     formattedString = resultItem
                 ElseIf (hasMatch + Len(prefixText)) = columnLength Then
-                    formattedString = "..." + resultItem.Substring(hasMatch - columnLength, hasMatch)
+                    formattedString = resultItem.Substring(0, columnLength) + "..."
                 ElseIf Len(resultItem) - hasMatch < middleLength Then
-                    formattedString = "..." + resultItem.Substring(Len(resultItem) - columnLength, Len(resultItem))
+                    formattedString = "..." + resultItem.Substring(Len(resultItem) - columnLength, columnLength)
                 ElseIf hasMatch <= middleLength Then
                     formattedString = resultItem.Substring(0, columnLength) + "..."
                 Else
