@@ -344,14 +344,14 @@ Public Class BaseContentUnitDefinitionTableControl
         If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not (itemIndex = 0) Then
           ' starting at ^searchitem (if AutoTypeAheadWordSeparators = space (" "))
           ' starting at either ^searchitem or <char><searchitem> (if AutoTypeAheadWordSeparators = others)
-          Dim regexSearchByWordsStartingWith As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+          Dim regexSearchByWordsStartingWith As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
           If regexSearchByWordsStartingWith.IsMatch(resultItem) Then
               itemIndex = regexSearchByWordsStartingWith.Match(resultItem).Index
               bMatchFound = True
           End If
 
           If (Not resultItem(itemIndex).ToString() = " ") Then
-            Dim regexSearchByWordsWithPhrases As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Dim regexSearchByWordsWithPhrases As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             If regexSearchByWordsWithPhrases.IsMatch(resultItem) Then
               itemIndex = regexSearchByWordsWithPhrases.Match(resultItem).Index
               bMatchFound = True
@@ -362,7 +362,7 @@ Public Class BaseContentUnitDefinitionTableControl
         If itemIndex = 0 Or bMatchFound Or BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadSearch).Equals("anywhereinstring") Then
           If (BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
             'starts displaying the matching result item from the beginning of that phrase (if AutoTypeAheadDisplayFoundText = atbeginningofmatchedstring)
-            Dim regexSearchByAnywhereinstringJustFromBeginning As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Dim regexSearchByAnywhereinstringJustFromBeginning As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadSearch).Equals("anywhereinstring") Then
               If regexSearchByAnywhereinstringJustFromBeginning.IsMatch(resultItem) Then
                 itemIndex = regexSearchByAnywhereinstringJustFromBeginning.Match(resultItem).Index
@@ -404,7 +404,7 @@ Public Class BaseContentUnitDefinitionTableControl
               resultString = resultItem
             ElseIf (itemIndex + Microsoft.VisualBasic.Len(prefixText) = columnLength) Then
               'if result matches user search criteria with the displayed data string
-              resultString = "..." & resultItem.Substring((itemIndex-columnLength), itemIndex)
+              resultString = resultItem.Substring(0, columnLength) & "..."
             ElseIf (Microsoft.VisualBasic.Len(resultItem) - itemIndex < newStringStartIdx) Then
               ' search result is located at last portion of my string
               resultString = "..." & resultItem.Substring(Microsoft.VisualBasic.Len(resultItem) - columnLength, columnLength)
