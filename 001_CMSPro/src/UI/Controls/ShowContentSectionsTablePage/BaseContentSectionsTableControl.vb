@@ -345,8 +345,8 @@ Public Class BaseContentSectionsTableControl
         			If searchText.StartsWith("...") Then
        				search_Texts = searchText.Substring(3, searchText.Length - 3)
         				End If
-        				If searchText.EndsWith("...") Then
-            				search_Texts = searchText.Substring(0, searchText.Length - 3)
+        				If search_Texts.EndsWith("...") Then
+            				search_Texts = search_Texts.Substring(0, search_Texts.Length - 3)
         				End If
         search_Texts = search_Texts.Trim()
 	   				If MiscUtils.IsValueSelected(search_Texts) Then
