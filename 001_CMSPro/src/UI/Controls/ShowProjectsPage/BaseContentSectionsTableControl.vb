@@ -462,17 +462,17 @@ Public Class BaseContentSectionsTableControl
    
       
         ' In word-start mode, an item that does not begin with the prefix is searched again for
-        ' the prefix following a separator. The separators and prefixText are used as regex
-        ' pattern text, not as literals.
+        ' the prefix following a separator. The separators are used as regex pattern text;
+        ' prefixText is matched literally.
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And found_at <> 0 Then
-            Dim wordStartRegEx As Regex = new Regex(AutoTypeAheadWordSeparators + prefixText,  RegexOptions.IgnoreCase)
+            Dim wordStartRegEx As Regex = new Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText),  RegexOptions.IgnoreCase)
             If wordStartRegEx.IsMatch(resultItem)  Then
                 found_at = wordStartRegEx.Match(resultItem).Index
                 startsWith = True
             End If
 
             If Not resultItem.Chars(found_at).ToString = " "  Then
-                Dim wsRegEx As Regex = new Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText,  RegexOptions.IgnoreCase)
+                Dim wsRegEx As Regex = new Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText),  RegexOptions.IgnoreCase)
                 If wsRegEx.IsMatch(resultItem)  Then
                     found_at = wsRegEx.Match(resultItem).Index
                     startsWith = True
@@ -487,7 +487,7 @@ Public Class BaseContentSectionsTableControl
             'or it was found / matched.
 
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                Dim beforeRegEx As Regex = new Regex("\\S*"+prefixText,  RegexOptions.IgnoreCase)
+                Dim beforeRegEx As Regex = new Regex("\S*"+Regex.Escape(prefixText),  RegexOptions.IgnoreCase)
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso beforeRegEx.IsMatch(resultItem)  Then
                     found_at = beforeRegEx.Match(resultItem).Index
                     startsWith = True
@@ -518,7 +518,7 @@ Public Class BaseContentSectionsTableControl
                 If Len(resultItem) <= columnLength Then
                     displayStr = resultItem
                 ElseIf found_at + Len(prefixText) = columnLength Then
-                    displayStr = "..." & resultItem.Substring(found_at - columnLength, found_at)
+                    displayStr = resultItem.Substring(0, columnLength) & "..."
                 ElseIf Len(resultItem) - found_at < dispMatchLen Then
                     displayStr = "..." & resultItem.Substring(Len(resultItem) - columnLength)
                 ElseIf found_at <= dispMatchLen Then
