@@ -273,7 +273,7 @@ Public Class BaseProjectsRecordControl
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And (Not begin = 0) Then
                 'Check for first word in resultItem that matches the prefixText, when formatted with all possible
                 'WordSeparators (e.g. ' ab, ( ab, (ab , $ab.
-                Dim regexWordSeparatorMatchString As New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                Dim regexWordSeparatorMatchString As New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If regexWordSeparatorMatchString.IsMatch(resultItem) Then
                     'begin is index of first character of prefixText. The actual word match begins one character after
                     'for all WordSeparators except for space.
@@ -286,7 +286,7 @@ Public Class BaseProjectsRecordControl
                 If Not resultItem.Chars(begin).ToString = " " Then
                     'Match first immediate word preceeded by a WordSeparator other than space - begins any word \S*
                     'Examples: (abcd, [abcd, .abcd, ...abcd
-                    Dim regexFirstImmediateWord As New Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                    Dim regexFirstImmediateWord As New Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If regexFirstImmediateWord.IsMatch(resultItem) Then
                         'begin is the index of the preceeding \S* from the current match index.
                         begin = regexFirstImmediateWord.Match(resultItem).Index
@@ -309,7 +309,7 @@ Public Class BaseProjectsRecordControl
                     'Case 2: When prefixText = "opher", suggestion item will be "...opher Jones"
                     'Case 3: When prefixText = "ne", suggestion item will be "Christopher Jon..."
                     'We search for non-space chars preceeded by a space after prefixText. Or \S* chars preceeded by space
-                    Dim regexEndWord As New Regex ("\\S*" + prefixText, RegexOptions.IgnoreCase)
+                    Dim regexEndWord As New Regex ("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regexEndWord.IsMatch(resultItem)
                         begin = regexEndWord.Match(resultItem).Index
                         wordMatchFound = True
@@ -343,9 +343,9 @@ Public Class BaseProjectsRecordControl
                         strItemToAdd = resultItem 
                     ElseIf begin + Len(prefixText) = columnLength Then
                         'If prefixText is at the end of resultItem, then display length = columnLength
-                        strItemToAdd = "..." + resultItem.Substring(begin - columnLength ,begin)
+                        strItemToAdd = resultItem.Substring(0 ,columnLength) + "..."
                     ElseIf Len(resultItem) - begin < middleOfColumn Then
-                        strItemToAdd = "..." + resultItem.Substring(Len(resultItem) - columnLength ,Len(resultItem))
+                        strItemToAdd = "..." + resultItem.Substring(Len(resultItem) - columnLength ,columnLength)
                     ElseIf begin <= middleOfColumn
                         strItemToAdd = resultItem.Substring(0 ,columnLength) + "..."
                     Else
