@@ -82,10 +82,10 @@ Namespace UI.Controls.ShowProjectsPage
             If displayedLen > 100 Then 
                displayedLen = 100 
             End If 
-            ' A value of exactly 100 characters also reaches this branch and gets "..." appended.
+            ' Only a value longer than 100 characters reaches this branch and gets "..." appended.
             ' A 150-character value is cut to its first 100 characters, passed through
             ' EncodeStringForHtmlDisplay, and then shown with "..." added.
-            If displayedLen = 100 Then
+            If Len(formattedValue) > 100 Then
                 formattedValue = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(formattedValue.Substring(0, displayedLen))
                 formattedValue = formattedValue & "..."
             End If
