@@ -304,7 +304,7 @@ Public Class BaseProjectsTableControl
                 ' The separator pattern and the prefix are joined into one regular expression, so
                 ' both are read as pattern text. A match moves retIndex to the start of the
                 ' separator before the matched word.
-                Dim reg1 As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim reg1 As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If reg1.IsMatch(resultItem) Then
 
                     retIndex = reg1.Match(resultItem).Index
@@ -313,7 +313,7 @@ Public Class BaseProjectsTableControl
 
                 If Not (resultItem.Chars(retIndex).ToString() = " ") Then
 
-                    Dim reg2 As New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim reg2 As New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If reg2.IsMatch(resultItem) Then
 
                         retIndex = reg2.Match(resultItem).Index
@@ -328,7 +328,7 @@ Public Class BaseProjectsTableControl
 
                 If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
 
-                    Dim reg As New System.Text.RegularExpressions.Regex("\\S*" & prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim reg As New System.Text.RegularExpressions.Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
                     If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso reg.IsMatch(resultItem)) Then
 
@@ -373,13 +373,13 @@ Public Class BaseProjectsTableControl
                     Else
 
                         If retIndex + Len(prefixText) = columnLength Then
-                            suggest = "..." & resultItem.Substring(retIndex - columnLength, retIndex)
+                            suggest = resultItem.Substring(0, columnLength) & "..."
 
                         Else
 
                             If (Len(resultItem) - retIndex < substringLength) Then
 
-                                suggest = "..." & resultItem.Substring(Len(resultItem) - columnLength, Len(resultItem))
+                                suggest = "..." & resultItem.Substring(Len(resultItem) - columnLength, columnLength)
                             Else
 
                                 ' If the match lies within the first half-width, the item is shown
