@@ -316,17 +316,17 @@ Public Overridable Function FormatSuggestions(ByVal prefixText As String, ByVal 
         Dim displayStr As String = ""
         Dim gotMatch As Boolean = False
         Dim matchFound As Boolean = False
-        ' The separator string and prefixText are joined into a regex pattern without escaping, so
-        ' regex characters in either act as pattern syntax.
+        ' The separator string is used as regex syntax; prefixText is escaped and matched
+        ' literally.
         If BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And searchStartIndex <> 0 Then
             ' match words beginning with search string
-            Dim searchRegex As Regex = New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+            Dim searchRegex As Regex = New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If searchRegex.IsMatch(resultItem) Then
                 searchStartIndex = searchRegex.Match(resultItem).Index
                 matchFound = True
             End If
             If resultItem(searchStartIndex).ToString <> " " Then
-                searchRegex = New Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                searchRegex = New Regex("\\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If searchRegex.IsMatch(resultItem) Then
                     searchStartIndex = searchRegex.Match(resultItem).Index
                     matchFound = True
@@ -339,7 +339,7 @@ Public Overridable Function FormatSuggestions(ByVal prefixText As String, ByVal 
             ' that start with the search string or anywhere in the string, extract the substring 
             If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                 ' cutoff is at the beginning of the matched string
-                Dim searchRegex As Regex = New Regex("\\S*" + prefixText, RegexOptions.IgnoreCase)
+                Dim searchRegex As Regex = New Regex("\\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If (BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
                     If searchRegex.IsMatch(resultItem) Then
                         searchStartIndex = searchRegex.Match(resultItem).Index
@@ -370,7 +370,7 @@ Public Overridable Function FormatSuggestions(ByVal prefixText As String, ByVal 
                 If Len(resultItem) <= columnLength Then
                     displayStr = resultItem
                 ElseIf (searchStartIndex + Len(prefixText)) = columnLength Then
-                    displayStr = "..." + resultItem.Substring(searchStartIndex - columnLength, searchStartIndex)
+                    displayStr = resultItem.Substring(0, columnLength) + "..."
                 ElseIf (Len(resultItem) - searchStartIndex) < stringOffset Then
                     ' A match close to the end shows the last columnLength characters.
                     displayStr = "..." + resultItem.Substring(Len(resultItem) - columnLength, columnLength)
@@ -384,11 +384,11 @@ Public Overridable Function FormatSuggestions(ByVal prefixText As String, ByVal 
             ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 ' cutoff is at the end of the matched string
                 Dim searchRegex As Regex = New Regex("\s", RegexOptions.IgnoreCase) ' match occurrence of whitespace char
-                ' This moves the cut point to the first whitespace after the match start, or to
+                ' This moves the cut point to the first whitespace after the matched text, or to
                 ' the end of the string. For "red apple pie" with the match at 4, the cut is at 9,
                 ' giving "red apple...".
-                If searchRegex.IsMatch(resultItem, searchStartIndex + 1) Then
-                    searchStartIndex = searchRegex.Match(resultItem, searchStartIndex + 1).Index
+                If searchRegex.IsMatch(resultItem, searchStartIndex + Len(prefixText)) Then
+                    searchStartIndex = searchRegex.Match(resultItem, searchStartIndex + Len(prefixText)).Index
                 Else
                     searchStartIndex = resultItem.Length
                 End If
