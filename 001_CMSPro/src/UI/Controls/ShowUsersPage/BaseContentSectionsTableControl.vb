@@ -468,7 +468,7 @@ Namespace UI.Controls.ShowUsersPage
             ' position 0. AutoTypeAheadWordSeparators is placed in front of the prefix as part of
             ' a regular expression pattern.
             If (InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And columnTextIndex <> 0) Then
-                Dim wordprefix_regex As New Regex(AutoTypeAheadWordSeparators & prefixText, (RegexOptions.IgnoreCase))
+                Dim wordprefix_regex As New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), (RegexOptions.IgnoreCase))
                 If wordprefix_regex.IsMatch(resultItem) Then
                     columnTextIndex = wordprefix_regex.Match(resultItem).Index
                     foundMatchPrefix = True
@@ -477,7 +477,7 @@ Namespace UI.Controls.ShowUsersPage
 
                 ' This is to match the first word in the string that is being searched. It is written seperately instead of using the above regular expression for optimization. 
                 If (resultItem.Chars(columnTextIndex).ToString() <> " ") Then
-                    Dim firstword_regex As New Regex("\\" & "S*" & AutoTypeAheadWordSeparators & prefixText, (RegexOptions.IgnoreCase))
+                    Dim firstword_regex As New Regex("\\" & "S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), (RegexOptions.IgnoreCase))
                     If firstword_regex.IsMatch(resultItem) Then
                         columnTextIndex = firstword_regex.Match(resultItem).Index
                         foundMatchPrefix = True
@@ -494,7 +494,7 @@ Namespace UI.Controls.ShowUsersPage
             Or InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
 
                 If InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim beginMatch_regex As New Regex("\\" & "S*" & prefixText, (RegexOptions.IgnoreCase))
+                    Dim beginMatch_regex As New Regex("\\" & "S*" & Regex.Escape(prefixText), (RegexOptions.IgnoreCase))
                     If InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") _
                         AndAlso beginMatch_regex.IsMatch(resultItem) Then
 
@@ -535,7 +535,7 @@ Namespace UI.Controls.ShowUsersPage
 
                         columnText = resultItem
                     ElseIf columnTextIndex + Len(prefixText) = columnLength Then
-                        columnText = "..." & resultItem.Substring(columnTextIndex - columnLength, columnTextIndex)
+                        columnText = resultItem.Substring(0, columnLength) & "..."
 
                     ElseIf Len(resultItem) - columnTextIndex < charsOnLeftOfPrefix Then
                         ' The match is close to the end, so the last columnLength characters are
