@@ -363,7 +363,7 @@ Public Class BaseUserRolesTableControl
         If Len(resultItem) <= columnLength Then
           displayText = resultItem
         ElseIf (foundTextIndex + Len(prefixText) = columnLength) Then
-          displayText = "..." + resultItem.Substring(foundTextIndex - columnLength, foundTextIndex)
+          displayText = resultItem.Substring(0, columnLength) + "..."
         ElseIf Len(resultItem) - foundTextIndex < foundTextPosition Then
           displayText = "..." + resultItem.Substring(Len(resultItem) - columnLength, columnLength)
         ElseIf foundTextIndex <= foundTextPosition Then
