@@ -308,16 +308,16 @@ Public Class BaseUsersRecordControl
             Dim resultAdded As Boolean = False
             
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And idx <> 0
-                ' The separator text and prefixText are joined into a regular expression without
-                ' escaping. Characters with meaning in a pattern therefore act as pattern syntax.
-                Dim separatorRegex As Regex = New Regex(AutoTypeAheadWordSeparators + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                ' The separator text is used as a pattern. prefixText is escaped, so its
+                ' characters always match literally.
+                Dim separatorRegex As Regex = New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If separatorRegex.IsMatch(resultItem) Then
                     idx = separatorRegex.Match(resultItem).Index
                     WordsStartingWithStartString = true
                 End If
                 
                 If resultItem(idx).ToString <> " " Then
-                    Dim regex2 As Regex = New Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim regex2 As Regex = New Regex("\\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If regex2.IsMatch(resultItem) Then
                          idx = regex2.Match(resultItem).Index
                         WordsStartingWithStartString = true
@@ -327,7 +327,7 @@ Public Class BaseUsersRecordControl
           
             If idx = 0 Or WordsStartingWithStartString Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")
                 If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring"))
-                    Dim singleWordEndRegex As Regex = New Regex("\\S*" + prefixText, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim singleWordEndRegex As Regex = New Regex("\\S*" + Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso singleWordEndRegex.IsMatch(resultItem)
                             idx = singleWordEndRegex.Match(resultItem).Index
                             WordsStartingWithStartString = true
@@ -358,7 +358,7 @@ Public Class BaseUsersRecordControl
                     If Len(resultItem) <= columnLength Then
                         DisplayItem = resultItem
                     ElseIf (idx + Len(prefixText)) = columnLength then
-                        DisplayItem = "..." & resultItem.Substring(idx - columnLength, idx)
+                        DisplayItem = resultItem.Substring(0, columnLength) & "..."
                     ElseIf (Len(resultItem) - idx < start_char) Then
                         DisplayItem = "..." & resultItem.Substring(Len(resultItem) - columnLength, columnLength)
                     ElseIf idx <= start_char Then
