@@ -313,8 +313,8 @@ Public Class BaseUsersTableControl
                 UsersSearchArea_formatedsearchText = searchText.Substring(3, CInt(searchText.Length - 3))
             End If
 
-            If searchText.EndsWith("...")
-                UsersSearchArea_formatedsearchText = searchText.Substring(0, CInt(searchText.Length - 3))
+            If UsersSearchArea_formatedsearchText.EndsWith("...")
+                UsersSearchArea_formatedsearchText = UsersSearchArea_formatedsearchText.Substring(0, CInt(UsersSearchArea_formatedsearchText.Length - 3))
             End If
             UsersSearchArea_formatedsearchText = UsersSearchArea_formatedsearchText.Trim()
             If MiscUtils.IsValueSelected(UsersSearchArea_formatedsearchText)
