@@ -25,6 +25,9 @@ Namespace UI
         Public Overrides Sub Reset()
 
             If fileName IsNot Nothing Then
+                If csvStrm IsNot Nothing Then
+                    csvStrm.Close()
+                End If
                 sr = New System.IO.StreamReader(fileName)
                 csvStrm = New CsvStream(sr)
             End If
@@ -124,6 +127,7 @@ Namespace UI
                 Dim inquotes As Boolean = False
                 Dim begincell As Boolean = True
                 Dim quoteClosed As Boolean = False
+                Dim quoteChar As Char = """"c
 
                 Dim b As New System.Text.StringBuilder
 
@@ -165,6 +169,7 @@ Namespace UI
                         ElseIf begincell AndAlso (c = """"c OrElse c = "'"c) Then
                             ' do not add the opening quote to the buffer
                             inquotes = True
+                            quoteChar = c
                             begincell = False
                             Continue While
 
@@ -175,10 +180,10 @@ Namespace UI
 
                         Else
 
-                            ' Either quote char can open or close a cell. Only a double quote
-                            ' after a quote is taken as an escape, so a doubled single quote does
-                            ' not give a literal single quote.
-                            If (c = """"c OrElse c = "'"c) AndAlso inquotes Then
+                            ' Either quote char can open a cell, and only the same char closes
+                            ' it. Only a double quote after a quote is taken as an escape, so a
+                            ' doubled single quote does not give a literal single quote.
+                            If c = quoteChar AndAlso inquotes Then
                                 ' a doubled quote is a literal quote, otherwise the quote ends the cell
                                 If GetNextChar(False) = """"c Then
                                     b.Append(GetNextChar(True))
