@@ -472,7 +472,7 @@ End Sub
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not foundStringIndex = 0 Then
 
             'Find all occurences of the pattern { Separator + prefixText) in resultItem
-            Dim regularExp As Regex = New Regex(AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+            Dim regularExp As Regex = New Regex(AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
             If regularExp.IsMatch(resultItem) = True Then
                 'Get the index of the first letter after the separator
                 foundStringIndex = regularExp.Match(resultItem).Index
@@ -486,7 +486,7 @@ End Sub
 
             'Used when foundStringIndex points to a word that is after a separator which contains letters
             If resultItem.Chars(foundStringIndex).ToString <> " " Then
-                regularExp = New Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, RegexOptions.IgnoreCase)
+                regularExp = New Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If regularExp.IsMatch(resultItem) = True Then
                     foundStringIndex = regularExp.Match(resultItem).Index
                     'Set isPrefixFoundInString to True 
@@ -502,7 +502,7 @@ End Sub
 
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
 
-                Dim regularExp As Regex = New Regex("\\S*" + prefixText, RegexOptions.IgnoreCase)
+                Dim regularExp As Regex = New Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") = True AndAlso _
                 regularExp.IsMatch(resultItem) Then

@@ -487,7 +487,7 @@ Public Class BaseUserRolesRecordControl
     
       If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
         ' Finds how many characters can be taken in total
-        Dim words As Regex = New Regex("\\" & "S*" + prefixText, RegexOptions.IgnoreCase)
+        Dim words As Regex = New Regex("\" & "S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso words.IsMatch(resultItem) Then
           strIndexOf = words.Match(resultItem).Index
           isWordFound = true

@@ -304,13 +304,13 @@ Public Class BaseContentSectionsRecordControl
 		' In word-start mode, a match not at index 0 counts only when it follows a match of
 		' AutoTypeAheadWordSeparators. replaceWordStartIndex then moves to that match.
 		If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And replaceWordStartIndex <> 0 Then
-			Dim regexAddressHabitatString2 As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+			Dim regexAddressHabitatString2 As Regex = New Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 			If regexAddressHabitatString2.IsMatch(resultItem) Then
 				replaceWordStartIndex = regexAddressHabitatString2.Match(resultItem).Index
 				isWordMatch = True
 			End If
 			If resultItem.Chars(replaceWordStartIndex).ToString() <> " " Then
-				Dim regexAddressHabitatString3 As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+				Dim regexAddressHabitatString3 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 				If regexAddressHabitatString3.IsMatch(resultItem) Then
 					replaceWordStartIndex = regexAddressHabitatString3.Match(resultItem).Index
 					isWordMatch = True
@@ -324,7 +324,7 @@ Public Class BaseContentSectionsRecordControl
 			Dim endIndex, beginIndex, startIndex As Integer
 
 			If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-				Dim regexWordStart As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+				Dim regexWordStart As Regex = New Regex("\S*" & System.Text.RegularExpressions.Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 				If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
 					If regexWordStart.IsMatch(resultItem) Then
 						replaceWordStartIndex = regexWordStart.Match(resultItem).Index

@@ -308,15 +308,15 @@ Public Class BaseContentUnitTableControl
              ' In word-start mode, a match that is not at position 0 only counts if the prefix
              ' follows a word separator.
              if(StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And positionOfSearchString <> 0) then  
-                 ' AutoTypeAheadWordSeparators and prefixText are joined as regex pattern text, so
-                 ' their regex metacharacters act as pattern syntax, not literal characters.
-                 Dim searchStringPatternWithWordSeparator as Regex = new Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                 ' AutoTypeAheadWordSeparators is regex pattern text; prefixText is escaped, so its
+                 ' characters match literally.
+                 Dim searchStringPatternWithWordSeparator as Regex = new Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                  If(searchStringPatternWithWordSeparator.IsMatch(resultItem)) then
                      positionOfSearchString = searchStringPatternWithWordSeparator.Match(resultItem).Index
                      recFound = true
                  End If 
                  If (resultItem(positionOfSearchString).ToString() <> " ") Then
-                     dim wordPatternWithWordSeparator as Regex = new Regex("\\S*" + AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                     dim wordPatternWithWordSeparator as Regex = new Regex("\S*" + AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                      If(wordPatternWithWordSeparator.IsMatch(resultItem)) then
                         positionOfSearchString = wordPatternWithWordSeparator.Match(resultItem).Index
                         recFound = true
@@ -328,7 +328,7 @@ Public Class BaseContentUnitTableControl
               If((positionOfSearchString = 0) Or recFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) then
               
                  If(StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")) Then
-                   Dim searchStringPattern as Regex = new Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+                   Dim searchStringPattern as Regex = new Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                    If(StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso searchStringPattern.IsMatch(resultItem)) then
                     positionOfSearchString =  searchStringPattern.Match(resultItem).Index   
                     recFound = true

@@ -360,7 +360,7 @@ Public Class BaseContentUnitDefinitionRecordControl
                 ' Returns true if the regular expression finds a match
                 ' Returns false if no match is found.
                 If resultItem.Chars(prefixFoundInString) <> " " Then
-                   Dim reg As New System.Text.RegularExpressions.Regex("\\S*" + AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
+                   Dim reg As New System.Text.RegularExpressions.Regex("\S*" + AutoTypeAheadWordSeparators + System.Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
                    'Returns true if the regular expression finds a match
                    ' Returns false if no match is found.
                    If reg.IsMatch(resultItem) Then
@@ -379,7 +379,7 @@ Public Class BaseContentUnitDefinitionRecordControl
 			    ' if the AutoTypeAheadDisplayFoundText is found in the middle, Show only from the current word 
 			    If InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
 			        'Set the word boundary as white space
-                    Dim regPrefix As New System.Text.RegularExpressions.Regex("\\S*" + System.Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim regPrefix As New System.Text.RegularExpressions.Regex("\S*" + System.Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then 
                         'Returns true if the regular expression finds a match
                         ' Returns false if no match is found.

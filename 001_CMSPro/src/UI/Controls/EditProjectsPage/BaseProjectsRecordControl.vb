@@ -257,7 +257,7 @@ Public Class BaseProjectsRecordControl
 					Select Case true
 						Case Else
 						   'applying regular exp
-							Dim regExp As Global.System.Text.RegularExpressions.Regex = new Global.System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + prefixText, Global.System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+							Dim regExp As Global.System.Text.RegularExpressions.Regex = new Global.System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators + Global.System.Text.RegularExpressions.Regex.Escape(prefixText), Global.System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 							'catch the word starting index
 							If regExp.IsMatch(resultItem)
 								startingIndex = regExp.Match(resultItem).Index
@@ -266,7 +266,7 @@ Public Class BaseProjectsRecordControl
 							
 							If Not resultItem.Chars(startingIndex).ToString() = " "
 								'checking some more...
-								Dim spacesRegExp As Global.System.Text.RegularExpressions.Regex = new Global.System.Text.RegularExpressions.Regex("\\S*" + AutoTypeAheadWordSeparators + prefixText, Global.System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+								Dim spacesRegExp As Global.System.Text.RegularExpressions.Regex = new Global.System.Text.RegularExpressions.Regex("\S*" + AutoTypeAheadWordSeparators + Global.System.Text.RegularExpressions.Regex.Escape(prefixText), Global.System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 								If spacesRegExp.IsMatch(resultItem) Then
 									startingIndex = spacesRegExp.Match(resultItem).Index
 									wordStartingIndex = True
@@ -281,7 +281,7 @@ Public Class BaseProjectsRecordControl
 				Select Case true
 					Case StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring")
 						'get the indexof the next nonalphanumeric character. if autoTypeAhead has search option to wordsthatstatswithsearchstring then find the next value which is space and starts with possible value w
-						Dim regEx As Global.System.Text.RegularExpressions.Regex = new Global.System.Text.RegularExpressions.Regex("\\S*" + prefixText, Global.System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+						Dim regEx As Global.System.Text.RegularExpressions.Regex = new Global.System.Text.RegularExpressions.Regex("\S*" + Global.System.Text.RegularExpressions.Regex.Escape(prefixText), Global.System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 						
 						If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regEx.IsMatch(resultItem)
 							startingIndex = regEx.Match(resultItem).Index

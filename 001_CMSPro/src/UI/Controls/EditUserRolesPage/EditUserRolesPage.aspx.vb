@@ -301,9 +301,9 @@ Public Class BaseUserRolesRecordControl
         
         ''' <summary>
         ''' Builds one display line for a type-ahead suggestion from resultItem and adds it to
-        ''' resultList. Returns True only when a new line was added. prefixText and
-        ''' AutoTypeAheadWordSeparators go into the regex patterns as they are, so any regex
-        ''' characters in them keep their special meaning.
+        ''' resultList. Returns True only when a new line was added.
+        ''' AutoTypeAheadWordSeparators goes into the regex patterns as it is, so its regex
+        ''' characters keep their special meaning; prefixText is escaped and matched literally.
         ''' </summary>
         Public Overridable Function FormatSuggestions(ByVal prefixText As String, ByVal resultItem As String, ByVal columnLength As Integer, ByVal AutoTypeAheadDisplayFoundText As String, ByVal autoTypeAheadSearch As String, ByVal AutoTypeAheadWordSeparators As String, ByVal resultList As ArrayList) As Boolean
             ' This method is called from the Pagecontroller class to format the entries for UserType Ahead functionality.
@@ -318,7 +318,7 @@ Public Class BaseUserRolesRecordControl
             ' prefix.
             If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And beginIndex <> 0 Then
                
-                Dim wordsStartingWithPrefixText As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                Dim wordsStartingWithPrefixText As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 
                 If (wordsStartingWithPrefixText.IsMatch(resultItem)) Then
                     beginIndex = wordsStartingWithPrefixText.Match(resultItem).Index
@@ -327,7 +327,7 @@ Public Class BaseUserRolesRecordControl
 
                 If resultItem(beginIndex).ToString() <> " " Then
                     
-                        Dim wordsEndingWithPrefixText As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+                        Dim wordsEndingWithPrefixText As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                         If (wordsEndingWithPrefixText.IsMatch(resultItem)) Then
                             beginIndex = wordsEndingWithPrefixText.Match(resultItem).Index
                             recHasWordsThatStartWithSearchString = True
@@ -345,7 +345,7 @@ Public Class BaseUserRolesRecordControl
                 ' "...", 20 in all.
                 If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                     
-                    Dim wordsEqualToPrefixText As Regex = New Regex("\S*" & prefixText, RegexOptions.IgnoreCase)
+                    Dim wordsEqualToPrefixText As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso (wordsEqualToPrefixText.IsMatch(resultItem)) Then
                         beginIndex = wordsEqualToPrefixText.Match(resultItem).Index
                         recHasWordsThatStartWithSearchString = True

@@ -433,16 +433,16 @@ CMSPro.Business.UserRolesTable.Instance.InnerFilter = Nothing
 		' code to search for wordstartingwith of searchTerm in the resultItem list
 		
 		If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals ("wordsstartingwithsearchstring") And index <> 0 Then
-			' The separators string and prefixText are put into the pattern as they are, so any
-			' regex metacharacters in them take effect.
-			wordSeparatorsRegex = new RegularExpressions.Regex(AutoTypeAheadWordSeparators + preFixText, RegularExpressions.RegexOptions.IgnoreCase)
+			' The separators string is put into the pattern as it is, so its regex
+			' metacharacters take effect; prefixText is escaped.
+			wordSeparatorsRegex = new RegularExpressions.Regex(AutoTypeAheadWordSeparators + RegularExpressions.Regex.Escape(preFixText), RegularExpressions.RegexOptions.IgnoreCase)
 			If wordSeparatorsRegex.IsMatch(resultItem) Then
 				index = wordSeparatorsRegex.Match(resultItem).Index
 				isMatch = True
 			End If
 			
 			If Not resultItem(index).ToString.Equals (" ") Then
-				nonWordSeparatorsRegex = New RegularExpressions.Regex("\\S*" + autoTypeAheadWordSeparators + preFixText , RegularExpressions.RegexOptions.IgnoreCase)
+				nonWordSeparatorsRegex = New RegularExpressions.Regex("\S*" + autoTypeAheadWordSeparators + RegularExpressions.Regex.Escape(preFixText) , RegularExpressions.RegexOptions.IgnoreCase)
 				If nonWordSeparatorsRegex.IsMatch(resultItem) Then
 					index = nonWordSeparatorsRegex.Match(resultItem).Index
 					isMatch = True
@@ -457,7 +457,7 @@ CMSPro.Business.UserRolesTable.Instance.InnerFilter = Nothing
             ' To check and display start of matching String in resultItem.
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
 				Dim nonWordSeparatorsSearchStringRegex As RegularExpressions.Regex	
-				nonWordSeparatorsSearchStringRegex = New RegularExpressions.Regex("\\S*" + prefixText, RegularExpressions.RegexOptions.IgnoreCase)
+				nonWordSeparatorsSearchStringRegex = New RegularExpressions.Regex("\S*" + RegularExpressions.Regex.Escape(prefixText), RegularExpressions.RegexOptions.IgnoreCase)
 				If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
 					If nonWordSeparatorsSearchStringRegex.IsMatch(resultItem) Then	
 						index = nonWordSeparatorsSearchStringRegex.Match(resultItem).Index							

@@ -312,7 +312,7 @@ Public Class BaseContentSectionsRecordControl
             ' Check if there are any matches where a whole word is typed in, only find matches where last word contains
             ' the search string
             If resultItem(hasMatch).ToString() <> " " Then
-                Dim RegExp2 As New Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim RegExp2 As New Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If RegExp2.IsMatch(resultItem) Then
                     hasMatch = RegExp2.Match(resultItem).Index
                     isMatchFound = True
@@ -324,7 +324,7 @@ Public Class BaseContentSectionsRecordControl
         ' in anywhere-in-string mode.
         If hasMatch = 0 Or isMatchFound = True Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                Dim regMatchWholeWord As New Text.RegularExpressions.Regex("\\S*" & prefixText, Text.RegularExpressions.RegexOptions.IgnoreCase)
+                Dim regMatchWholeWord As New Text.RegularExpressions.Regex("\S*" & Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regMatchWholeWord.IsMatch(resultItem) Then
                     hasMatch = regMatchWholeWord.Match(resultItem).Index
                     isMatchFound = True

@@ -351,7 +351,7 @@ Public Class BaseContentUnitDefinitionTableControl
           End If
 
           If (Not resultItem(itemIndex).ToString() = " ") Then
-            Dim regexSearchByWordsWithPhrases As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Dim regexSearchByWordsWithPhrases As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
             If regexSearchByWordsWithPhrases.IsMatch(resultItem) Then
               itemIndex = regexSearchByWordsWithPhrases.Match(resultItem).Index
               bMatchFound = True

@@ -463,7 +463,7 @@ Public Class BaseContentSectionsTableControl
 				End If
 				' If the searchstring is the first word in the string then matchedAt is > 0
 				If resultItem(matchedAt).ToString() <> " " Then
-					Dim regEx2 As Regex = new Regex("\\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
+					Dim regEx2 As Regex = new Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 					If regEx2.IsMatch(resultItem) Then
 						matchedAt = regEx2.Match(resultItem).Index
 						wordsStartsWithSearchStringFound = True
@@ -476,7 +476,7 @@ Public Class BaseContentSectionsTableControl
 			If (matchedAt = 0 Or wordsStartsWithSearchStringFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
 				' Only AtBeginningOfMatchedString is passed by the caller shown here.
 				If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-					Dim regEx3 As Regex = new Regex("\\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
+					Dim regEx3 As Regex = new Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
 					If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
 	                 If regEx3.IsMatch(resultItem) Then
 	                 	matchedAt = regEx3.Match(resultItem).Index
@@ -506,9 +506,9 @@ Public Class BaseContentSectionsTableControl
 					If Len(resultItem) <= columnLength Then
 	                    	resultValue = resultItem
 	                ElseIf  matchedAt + Len(prefixText) = columnLength Then
-	                	resultValue = "..." & resultItem.Substring(matchedAt - columnLength, matchedAt)
+	                	resultValue = resultItem.Substring(0, columnLength) & "..."
 	                ElseIf Len(resultItem) - matchedAT < midPos Then
-	                	resultValue = "..." & resultItem.Substring(Len(resultItem) - columnLength, Len(resultItem))
+	                	resultValue = "..." & resultItem.Substring(Len(resultItem) - columnLength, columnLength)
 	                ElseIf matchedAt <= midPos Then
 	                	resultValue = resultItem.Substring(0, columnLength) & "..."
 	            	Else

@@ -301,8 +301,8 @@ Public Class BaseProjectsTableControl
             ' Create the search string for the findings that start with the search phrase
             If (StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And retIndex <> 0) Then
 
-                ' The separator pattern and the prefix are joined into one regular expression, so
-                ' both are read as pattern text. A match moves retIndex to the start of the
+                ' The separator pattern and the escaped prefix are joined into one regular
+                ' expression. A match moves retIndex to the start of the
                 ' separator before the matched word.
                 Dim reg1 As New System.Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If reg1.IsMatch(resultItem) Then

@@ -326,7 +326,7 @@ Public Overridable Function FormatSuggestions(ByVal prefixText As String, ByVal 
                 matchFound = True
             End If
             If resultItem(searchStartIndex).ToString <> " " Then
-                searchRegex = New Regex("\\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
+                searchRegex = New Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If searchRegex.IsMatch(resultItem) Then
                     searchStartIndex = searchRegex.Match(resultItem).Index
                     matchFound = True
@@ -339,7 +339,7 @@ Public Overridable Function FormatSuggestions(ByVal prefixText As String, ByVal 
             ' that start with the search string or anywhere in the string, extract the substring 
             If BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                 ' cutoff is at the beginning of the matched string
-                Dim searchRegex As Regex = New Regex("\\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
+                Dim searchRegex As Regex = New Regex("\S*" + Regex.Escape(prefixText), RegexOptions.IgnoreCase)
                 If (BaseClasses.Utils.StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")) Then
                     If searchRegex.IsMatch(resultItem) Then
                         searchStartIndex = searchRegex.Match(resultItem).Index

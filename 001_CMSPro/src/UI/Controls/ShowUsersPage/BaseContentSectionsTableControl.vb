@@ -477,7 +477,7 @@ Namespace UI.Controls.ShowUsersPage
 
                 ' This is to match the first word in the string that is being searched. It is written seperately instead of using the above regular expression for optimization. 
                 If (resultItem.Chars(columnTextIndex).ToString() <> " ") Then
-                    Dim firstword_regex As New Regex("\\" & "S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), (RegexOptions.IgnoreCase))
+                    Dim firstword_regex As New Regex("\" & "S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), (RegexOptions.IgnoreCase))
                     If firstword_regex.IsMatch(resultItem) Then
                         columnTextIndex = firstword_regex.Match(resultItem).Index
                         foundMatchPrefix = True
@@ -494,7 +494,7 @@ Namespace UI.Controls.ShowUsersPage
             Or InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
 
                 If InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-                    Dim beginMatch_regex As New Regex("\\" & "S*" & Regex.Escape(prefixText), (RegexOptions.IgnoreCase))
+                    Dim beginMatch_regex As New Regex("\" & "S*" & Regex.Escape(prefixText), (RegexOptions.IgnoreCase))
                     If InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") _
                         AndAlso beginMatch_regex.IsMatch(resultItem) Then
 

@@ -314,13 +314,13 @@ Public Class BaseUserRolesTableControl
     ' Only runs when the prefix is not already at the start. The separator pattern is placed in
     ' front of the prefix, so the index found is that of the separator.
     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And foundTextIndex <> 0 Then
-      Dim rgWordsStartingWithSearchStr As Regex = New Regex(AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+      Dim rgWordsStartingWithSearchStr As Regex = New Regex(AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
       If rgWordsStartingWithSearchStr.IsMatch(resultItem) Then
         foundTextIndex = rgWordsStartingWithSearchStr.Match(resultItem).Index
         searchTextFound = True
       End If
       If (Not resultItem(foundTextIndex).ToString() = " ") Then
-        Dim rgStringsStartingWithSearchText As Regex = New Regex("\\S*" & AutoTypeAheadWordSeparators & prefixText, RegexOptions.IgnoreCase)
+        Dim rgStringsStartingWithSearchText As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
         If rgStringsStartingWithSearchText.IsMatch(resultItem) Then
           foundTextIndex = rgStringsStartingWithSearchText.Match(resultItem).Index
           searchTextFound = True
@@ -332,7 +332,7 @@ Public Class BaseUserRolesTableControl
     ' position is allowed.
     If foundTextIndex = 0 Or searchTextFound Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
       If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
-        Dim foundTextIndexStartingFromWord As Regex = New Regex("\\S*" & prefixText, RegexOptions.IgnoreCase)
+        Dim foundTextIndexStartingFromWord As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
         If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso foundTextIndexStartingFromWord.IsMatch(resultItem) Then
           foundTextIndex = foundTextIndexStartingFromWord.Match(resultItem).Index
           searchTextFound = True

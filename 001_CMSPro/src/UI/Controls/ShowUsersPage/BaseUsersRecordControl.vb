@@ -317,7 +317,7 @@ Public Class BaseUsersRecordControl
                 End If
                 
                 If resultItem(idx).ToString <> " " Then
-                    Dim regex2 As Regex = New Regex("\\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim regex2 As Regex = New Regex("\S*" + AutoTypeAheadWordSeparators + Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If regex2.IsMatch(resultItem) Then
                          idx = regex2.Match(resultItem).Index
                         WordsStartingWithStartString = true
@@ -327,7 +327,7 @@ Public Class BaseUsersRecordControl
           
             If idx = 0 Or WordsStartingWithStartString Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring")
                 If (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring"))
-                    Dim singleWordEndRegex As Regex = New Regex("\\S*" + Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                    Dim singleWordEndRegex As Regex = New Regex("\S*" + Regex.Escape(prefixText), System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                     If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso singleWordEndRegex.IsMatch(resultItem)
                             idx = singleWordEndRegex.Match(resultItem).Index
                             WordsStartingWithStartString = true

@@ -415,7 +415,7 @@ Public Class BaseUsersTableControl
             End If
             If resultItem(index).ToString() <> " " Then
             ' If search begins in last letters starts of one word and end in first letters of next word.
-              Dim nonStartsWithMatchRegEx As Regex = new Regex("\\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
+              Dim nonStartsWithMatchRegEx As Regex = new Regex("\S*" & AutoTypeAheadWordSeparators & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
               If nonStartsWithMatchRegEx.IsMatch(resultItem) Then
                 index = nonStartsWithMatchRegEx.Match(resultItem).Index
                 isWordsMatching = true
@@ -425,7 +425,7 @@ Public Class BaseUsersTableControl
           
           If index = 0 Or isWordsMatching  Or StringUtils.InvariantLCase(autoTypeAheadSearch) = StringUtils.InvariantLCase("AnywhereInString") Then
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText) = StringUtils.InvariantLCase("AtBeginningOfMatchedString") Then
-              Dim sarchFirstWordRegEx As Regex = New Regex("\\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
+              Dim sarchFirstWordRegEx As Regex = New Regex("\S*" & Regex.Escape(prefixText), RegexOptions.IgnoreCase)
               If StringUtils.InvariantLCase(autoTypeAheadSearch) = StringUtils.InvariantLCase("AnywhereInString") AndAlso sarchFirstWordRegEx.IsMatch(resultItem) Then
                 index = sarchFirstWordRegEx.Match(resultItem).Index
                 isWordsMatching = true
@@ -452,9 +452,9 @@ Public Class BaseUsersTableControl
               If Len(resultItem) <= columnLength Then
                 displaytext = resultItem
               ElseIf (index + Len(prefixText) = columnLength) Then
-                displaytext = "..." & resultItem.Substring(index - columnLength, index)
+                displaytext = resultItem.Substring(0, columnLength) & "..."
               ElseIf (Len(resultItem) - index < strPartitionSize) Then
-                displaytext = "..." & resultItem.Substring(Len(resultItem) - columnLength, Len(resultItem))
+                displaytext = "..." & resultItem.Substring(Len(resultItem) - columnLength, columnLength)
               ElseIf (index <= strPartitionSize) Then
                 displaytext = resultItem.Substring(0, columnLength) & "..."
               Else
