@@ -420,8 +420,8 @@ Public Class BaseContentSectionsRecordControl
                     ' The cut is extended to the first whitespace after the match. For "Annual
                     ' Report Summary" with the match at 7, it cuts at 13, giving "Annual
                     ' Report..." when columnLength is 20.
-                    If whiteSpaceRegex.IsMatch(resultItem, index + 1) Then
-                        index = whiteSpaceRegex.Match(resultItem, index + 1).Index
+                    If whiteSpaceRegex.IsMatch(resultItem, index + Len(prefixText)) Then
+                        index = whiteSpaceRegex.Match(resultItem, index + Len(prefixText)).Index
                     Else
                         index = resultItem.Length
                     End If

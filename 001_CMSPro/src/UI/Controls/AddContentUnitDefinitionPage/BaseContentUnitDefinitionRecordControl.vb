@@ -569,8 +569,8 @@ End Sub
                 Dim regularExp As Regex = New Regex("\s", RegexOptions.IgnoreCase)
                 ' The shown text runs to the end of the matched word, meaning the next whitespace
                 ' after the match. With no later whitespace, it runs to the end of the string.
-                If regularExp.IsMatch(resultItem, foundStringIndex + 1) = True Then
-                    foundStringIndex = regularExp.Match(resultItem, foundStringIndex + 1).Index
+                If regularExp.IsMatch(resultItem, foundStringIndex + Len(prefixText)) = True Then
+                    foundStringIndex = regularExp.Match(resultItem, foundStringIndex + Len(prefixText)).Index
                 Else
                     foundStringIndex = resultItem.Length
                 End If

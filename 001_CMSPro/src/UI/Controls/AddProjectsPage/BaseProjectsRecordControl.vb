@@ -505,11 +505,11 @@ Public Class BaseProjectsRecordControl
                     result = "..." & resultItem.Substring(indexOfPrefixText - numberOfChars, columnLength) & "..."
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
-                ' Moves the cut to the first whitespace after the match start, which is the end of
+                ' Moves the cut to the first whitespace after the matched text, which is the end of
                 ' the matched word, or to the string end when there is none.
                 Dim matchEOFRegEx As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-                If matchEOFRegEx.IsMatch(resultItem, indexOfPrefixText + 1) Then
-                    indexOfPrefixText = matchEOFRegEx.Match(resultItem, indexOfPrefixText + 1).Index
+                If matchEOFRegEx.IsMatch(resultItem, indexOfPrefixText + Len(prefixText)) Then
+                    indexOfPrefixText = matchEOFRegEx.Match(resultItem, indexOfPrefixText + Len(prefixText)).Index
                 Else
                     indexOfPrefixText = resultItem.Length
                 End If

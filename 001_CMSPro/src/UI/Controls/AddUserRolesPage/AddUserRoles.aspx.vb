@@ -534,12 +534,12 @@ Public Class BaseUserRolesRecordControl
         If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
           ' Finds word ending
           Dim words As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-          ' Moves strIndexOf to the first whitespace after the match start, or to the end of the
+          ' Moves strIndexOf to the first whitespace after the matched text, or to the end of the
           ' item. The text shown then ends at a word boundary. For example, with an end at 12 and
           ' columnLength 20, the result is the first 12 characters plus "..." unless that is the
           ' whole item.
-          If words.IsMatch(resultItem, strIndexOf + 1) Then
-            strIndexOf = words.Match(resultItem, strIndexOf + 1).Index
+          If words.IsMatch(resultItem, strIndexOf + Len(prefixText)) Then
+            strIndexOf = words.Match(resultItem, strIndexOf + Len(prefixText)).Index
           Else
             strIndexOf = resultItem.Length
           End If

@@ -330,8 +330,8 @@ Public Class BaseUsersRecordControl
             ElseIf BaseClasses.Utils.StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
 
                 Dim regExMatch As New Regex("\s", RegexOptions.IgnoreCase)
-                If regExMatch.IsMatch(resultItem, valueCharacterIndex + 1) Then
-                    valueCharacterIndex = regExMatch.Match(resultItem, valueCharacterIndex + 1).Index
+                If regExMatch.IsMatch(resultItem, valueCharacterIndex + Len(prefixText)) Then
+                    valueCharacterIndex = regExMatch.Match(resultItem, valueCharacterIndex + Len(prefixText)).Index
                 Else
                     valueCharacterIndex = resultItem.Length
                 End If

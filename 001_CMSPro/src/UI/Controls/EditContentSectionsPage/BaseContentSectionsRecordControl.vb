@@ -365,11 +365,11 @@ Public Class BaseContentSectionsRecordControl
 				End If
 
 			ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
-				' The shown text ends at the first whitespace after the match start, or at the end
+				' The shown text ends at the first whitespace after the matched text, or at the end
 				' of the item, so the matched word is shown whole.
 				Dim regexWordStart1 As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-				If (regexWordStart1.IsMatch(resultItem, replaceWordStartIndex + 1)) Then
-					replaceWordStartIndex = regexWordStart1.Match(resultItem, replaceWordStartIndex + 1).Index
+				If (regexWordStart1.IsMatch(resultItem, replaceWordStartIndex + Len(prefixText))) Then
+					replaceWordStartIndex = regexWordStart1.Match(resultItem, replaceWordStartIndex + Len(prefixText)).Index
 				Else
 					replaceWordStartIndex = resultItem.Length
 				End If

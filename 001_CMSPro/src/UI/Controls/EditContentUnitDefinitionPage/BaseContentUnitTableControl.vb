@@ -371,11 +371,11 @@ Public Class BaseContentUnitTableControl
 					End If   
 				 ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")) Then
 				    
-					' The shown text is extended to the next whitespace after the match start, or
+					' The shown text is extended to the next whitespace after the matched text, or
 					' to the end of the item, so the matched word ends the display.
 					Dim searchStringPattern as Regex = new Regex("\s", RegexOptions.IgnoreCase)
-					If(searchStringPattern.IsMatch(resultItem, positionOfSearchString+1)) Then
-					    positionOfSearchString = searchStringPattern.Match(resultItem, positionOfSearchString+1).Index
+					If(searchStringPattern.IsMatch(resultItem, positionOfSearchString + Len(prefixText))) Then
+					    positionOfSearchString = searchStringPattern.Match(resultItem, positionOfSearchString + Len(prefixText)).Index
 					Else
 					    positionOfSearchString = resultItem.Length
 					End If

@@ -429,10 +429,10 @@ Public Class BaseContentUnitDefinitionRecordControl
                         Dim regPrefixEnd As New System.Text.RegularExpressions.Regex("\s", Text.RegularExpressions.RegexOptions.IgnoreCase)
                         'Returns true if the regular expression finds a match 
                         ' Returns false if no match is found.
-                        If regPrefixEnd.IsMatch(resultItem, prefixFoundInString + 1) Then
+                        If regPrefixEnd.IsMatch(resultItem, prefixFoundInString + Len(prefixText)) Then
                              ' The cut point moves to the first whitespace after the match, or to
                              ' the end of the item, so the matched word is shown whole.
-                             prefixFoundInString = regPrefixEnd.Match(resultItem, prefixFoundInString + 1).Index
+                             prefixFoundInString = regPrefixEnd.Match(resultItem, prefixFoundInString + Len(prefixText)).Index
                         Else
                              prefixFoundInString = resultItem.Length()
                         End If

@@ -339,8 +339,8 @@ Public Class BaseProjectsRecordControl
 					' end of the text, so the shown text ends on the end of the matched word.
 					Case StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")
 						Dim regEx As Global.System.Text.RegularExpressions.Regex = new Global.System.Text.RegularExpressions.Regex("\s", Global.System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-						If regEx.IsMatch(resultItem, startingIndex + 1)
-							startingIndex = regEx.Match(resultItem, startingIndex + 1).Index
+						If regEx.IsMatch(resultItem, startingIndex + Len(prefixText))
+							startingIndex = regEx.Match(resultItem, startingIndex + Len(prefixText)).Index
 						Else
 							startingIndex = resultItem.Length
 						End If

@@ -391,12 +391,12 @@ Public Class BaseUserRolesRecordControl
                     ' display the matched term plus everything to the left of it to fill up the columnLength
                     
                     Dim wordSeparators As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-                    ' The match position moves to the first whitespace after its first character,
+                    ' The match position moves to the first whitespace after the matched text,
                     ' which is the end of the matched word, or to the end of the item if there is
                     ' none.
-                    If wordSeparators.IsMatch(resultItem, beginIndex + 1) Then
+                    If wordSeparators.IsMatch(resultItem, beginIndex + Len(prefixText)) Then
 
-                        beginIndex = wordSeparators.Match(resultItem, beginIndex + 1).Index
+                        beginIndex = wordSeparators.Match(resultItem, beginIndex + Len(prefixText)).Index
                     Else
                         beginIndex = resultItem.Length
                     End If

@@ -514,10 +514,10 @@ CMSPro.Business.UserRolesTable.Instance.InnerFilter = Nothing
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 Dim spaceRegex As RegularExpressions.Regex
 				spaceRegex = New RegularExpressions.Regex("\s", RegularExpressions.RegexOptions.IgnoreCase)
-				' The shown text ends at the first whitespace after the match start, or at the end
+				' The shown text ends at the first whitespace after the matched text, or at the end
 				' of the item, so the matched word is not cut.
-				If spaceRegex.IsMatch(resultItem, index+1) Then
-					index = spaceRegex.Match(resultItem, index+1).Index
+				If spaceRegex.IsMatch(resultItem, index + Len(prefixText)) Then
+					index = spaceRegex.Match(resultItem, index + Len(prefixText)).Index
 				Else
 					index = resultItem.Length()
 				End If

@@ -558,8 +558,8 @@ Public Class BaseUsersRecordControl
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                 'this code calculates the start and end index of the result returned for display in case of AtEndOfMatchedString mode
                 Dim findWhiteSpace As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-                If findWhiteSpace.IsMatch(resultItem, startIndex + 1) Then
-                    startIndex = findWhiteSpace.Match(resultItem, startIndex + 1).Index
+                If findWhiteSpace.IsMatch(resultItem, startIndex + Len(prefixText)) Then
+                    startIndex = findWhiteSpace.Match(resultItem, startIndex + Len(prefixText)).Index
                 Else
                     startIndex = resultItem.Length()
                 End If

@@ -364,11 +364,11 @@ Public Class BaseContentSectionsRecordControl
                     formattedString = "..." + resultItem.Substring(hasMatch - middleLength, columnLength) + "..."
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
-                ' This moves hasMatch to the first whitespace after the match start, i.e. the end
+                ' This moves hasMatch to the first whitespace after the matched text, i.e. the end
                 ' of the matched word, or to the end of the string.
                 Dim regMatchEndOfWord As New Text.RegularExpressions.Regex("\s", Text.RegularExpressions.RegexOptions.IgnoreCase)
-                If regMatchEndOfWord.IsMatch(resultItem, hasMatch + 1) Then
-                    hasMatch = regMatchEndOfWord.Match(resultItem, hasMatch + 1).Index
+                If regMatchEndOfWord.IsMatch(resultItem, hasMatch + Len(prefixText)) Then
+                    hasMatch = regMatchEndOfWord.Match(resultItem, hasMatch + Len(prefixText)).Index
                 Else
                     hasMatch = resultItem.Length
                 End If

@@ -420,11 +420,11 @@ Public Class BaseContentUnitDefinitionTableControl
             ' starts displaying the matching result item from the end of that string (if AutoTypeAheadDisplayFoundText = atendofmatchedstring)
             Dim regexSearchByWordEnds As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
-            ' The end position is moved to the first whitespace after the match start, or to the
+            ' The end position is moved to the first whitespace after the matched text, or to the
             ' end of the item. Example: columnLength 20, with the word ending at 35 inside a
             ' 50-character item, shows "..." plus characters 21 to 34 plus "...".
-            If (regexSearchByWordEnds.IsMatch(resultItem, itemIndex + 1)) Then
-              itemIndex = regexSearchByWordEnds.Match(resultItem, itemIndex + 1).Index
+            If (regexSearchByWordEnds.IsMatch(resultItem, itemIndex + Len(prefixText))) Then
+              itemIndex = regexSearchByWordEnds.Match(resultItem, itemIndex + Len(prefixText)).Index
             Else
               itemIndex = resultItem.Length
             End If

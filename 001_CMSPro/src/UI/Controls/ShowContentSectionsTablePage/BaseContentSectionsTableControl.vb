@@ -518,8 +518,8 @@ Public Class BaseContentSectionsTableControl
 					' Extends the cut point to the first whitespace after the match, or to the end
 					' of the value.
 					Dim regEx4 As Regex = new Regex("\s", RegexOptions.IgnoreCase)
-	            	If regEx4.IsMatch(resultItem, matchedAt + 1) Then
-	            		matchedAt = regEx4.Match(resultItem, matchedAt + 1).Index
+	            	If regEx4.IsMatch(resultItem, matchedAt + Len(prefixText)) Then
+	            		matchedAt = regEx4.Match(resultItem, matchedAt + Len(prefixText)).Index
 	            	Else
 						matchedAt = resultItem.Length
 					End If

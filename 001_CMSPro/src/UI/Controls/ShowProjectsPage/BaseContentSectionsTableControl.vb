@@ -528,11 +528,11 @@ Public Class BaseContentSectionsTableControl
                 End If
 
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
-                ' Moves found_at to the first whitespace after the match start, or to the end of
+                ' Moves found_at to the first whitespace after the matched text, or to the end of
                 ' the item. The shown text ends there.
                 Dim afterRegEx As Regex = new Regex("\s",  RegexOptions.IgnoreCase)
-                If afterRegEx.IsMatch(resultItem, found_at + 1) Then
-                    found_at = afterRegEx.Match(resultItem, found_at + 1).Index
+                If afterRegEx.IsMatch(resultItem, found_at + Len(prefixText)) Then
+                    found_at = afterRegEx.Match(resultItem, found_at + Len(prefixText)).Index
                 Else
                     found_at = resultItem.Length
                 End If

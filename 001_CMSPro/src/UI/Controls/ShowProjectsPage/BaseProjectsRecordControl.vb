@@ -361,11 +361,11 @@ Public Class BaseProjectsRecordControl
                     'Case 2: When prefixText = "opher", suggestion item will be "...Jones"
                     'Case 3: When prefixText = "ne", suggestion item will be "...her Jones"
                      Dim regexFirstSpace As New Regex ("\s", RegexOptions.IgnoreCase)
-                     ' Moves begin to the first whitespace after the match start, or to the end of
+                     ' Moves begin to the first whitespace after the matched text, or to the end of
                      ' the string. For "Christopher Jones" with prefix "c", begin becomes 11 and
                      ' the result is "Christopher...".
-                     If regexFirstSpace.IsMatch(resultItem, begin + 1)
-                         begin = regexFirstSpace.Match(resultItem, begin + 1).Index
+                     If regexFirstSpace.IsMatch(resultItem, begin + Len(prefixText))
+                         begin = regexFirstSpace.Match(resultItem, begin + Len(prefixText)).Index
                      Else 
                          begin = resultItem.Length
                      End If

@@ -399,14 +399,14 @@ Public Class BaseProjectsTableControl
 
                 ElseIf (StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")) Then
 
-                    ' In this mode the cut falls at the first whitespace after the match start, or
+                    ' In this mode the cut falls at the first whitespace after the matched text, or
                     ' at the end of the item. Example: in "alpha beta gamma" with the match at 6,
                     ' the cut falls at index 10.
                     Dim reg As New System.Text.RegularExpressions.Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
-                    If (reg.IsMatch(resultItem, retIndex + 1)) Then
+                    If (reg.IsMatch(resultItem, retIndex + Len(prefixText))) Then
 
-                        retIndex = reg.Match(resultItem, retIndex + 1).Index
+                        retIndex = reg.Match(resultItem, retIndex + Len(prefixText)).Index
                     Else
 
                         retIndex = resultItem.Length()

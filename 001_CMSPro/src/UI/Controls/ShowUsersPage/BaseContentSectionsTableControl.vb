@@ -554,10 +554,10 @@ Namespace UI.Controls.ShowUsersPage
                     End If
                 ElseIf InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
                     Dim nextwhitespace_regex As New Regex("\s", (RegexOptions.IgnoreCase))
-                    ' The matched word ends at the next whitespace after the first matched
-                    ' character. If there is none, it ends at the end of resultItem.
-                    If nextwhitespace_regex.IsMatch(resultItem, columnTextIndex + 1) Then
-                        columnTextIndex = nextwhitespace_regex.Match(resultItem, columnTextIndex + 1).Index
+                    ' The matched word ends at the next whitespace after the matched
+                    ' text. If there is none, it ends at the end of resultItem.
+                    If nextwhitespace_regex.IsMatch(resultItem, columnTextIndex + Len(prefixText)) Then
+                        columnTextIndex = nextwhitespace_regex.Match(resultItem, columnTextIndex + Len(prefixText)).Index
                     Else
                         columnTextIndex = resultItem.Length
                     End If

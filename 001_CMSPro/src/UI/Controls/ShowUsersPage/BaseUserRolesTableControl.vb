@@ -375,11 +375,11 @@ Public Class BaseUserRolesTableControl
         End If
       ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
     
-        ' Moves the index to the first whitespace after the match start, so the shown text ends
+        ' Moves the index to the first whitespace after the matched text, so the shown text ends
         ' with the word holding the match.
         Dim rgWhiteSpace As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-        If (rgWhiteSpace.IsMatch(resultItem, (foundTextIndex + 1))) Then
-          foundTextIndex = rgWhiteSpace.Match(resultItem, (foundTextIndex + 1)).Index
+        If (rgWhiteSpace.IsMatch(resultItem, (foundTextIndex + Len(prefixText)))) Then
+          foundTextIndex = rgWhiteSpace.Match(resultItem, (foundTextIndex + Len(prefixText))).Index
         Else
           foundTextIndex = resultItem.Length
         End If

@@ -369,11 +369,11 @@ Public Class BaseUsersRecordControl
                     
                     
                 ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring")
-                    ' idx moves to the first whitespace after the match start, or to the end of
+                    ' idx moves to the first whitespace after the matched text, or to the end of
                     ' the text. The shown text then ends at the end of the matched word.
                     Dim regexSpace As Regex = New Regex("\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-                    If regexSpace.IsMatch(resultItem, idx+1) Then
-                        idx = regexSpace.Match(resultItem, idx+1).Index
+                    If regexSpace.IsMatch(resultItem, idx + Len(prefixText)) Then
+                        idx = regexSpace.Match(resultItem, idx + Len(prefixText)).Index
                     Else
                         idx = resultItem.Length
                     End If

@@ -462,8 +462,8 @@ Public Class BaseUsersTableControl
               End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText) = StringUtils.InvariantLCase("AtEndOfMatchedString") Then
               Dim matchCompleteWordRegEx As Regex = New Regex("\s", RegexOptions.IgnoreCase)
-              If matchCompleteWordRegEx.IsMatch(resultItem, index + 1) Then
-                index = matchCompleteWordRegEx.Match(resultItem, index + 1).Index
+              If matchCompleteWordRegEx.IsMatch(resultItem, index + Len(prefixText)) Then
+                index = matchCompleteWordRegEx.Match(resultItem, index + Len(prefixText)).Index
               Else
                 ' If searched text is the last text.
                 index = resultItem.Length
