@@ -246,7 +246,7 @@ Namespace UI
                 Next
 
                 For Each ctl2 As System.Web.UI.Control In arrList
-                    If foundControlsList.IndexOf(ctl2.ID) < 0 Then
+                    If foundControlsList.IndexOf(ctl2.UniqueID) < 0 Then
                         currentRedirectUrl = ModifyRedirectUrlOfControl(ctl2, currentRedirectUrl, currentRedirectArgument, bEncrypt)
                     End If
                 Next
