@@ -378,10 +378,12 @@ Namespace Business
 
 		Public Overloads Shared Function DoesRecordExist(ByVal kv As BaseClasses.Data.KeyValue) As Boolean
 
-			' Any exception from GetRecord, not only a missing row, makes this return False.
+			' A database error from GetRecord is passed on; any other exception makes this return False.
 			Dim doesExist As Boolean = True
 			Try 
 				GetRecord(kv, False)
+			Catch ex As System.Data.Common.DbException
+				Throw
 			Catch 
 				doesExist = False
 			End Try

@@ -461,9 +461,11 @@ Public Class BaseContentSectionsTable
 	Public Shared Overloads Function [DoesRecordExist](ByVal kv As KeyValue) As Boolean
 		Dim exists As Boolean = True
 
-		' Any exception from GetRecord makes this return False, not only a missing row.
+		' A database error from GetRecord is passed on; any other exception makes this return False.
 		Try
 			GetRecord(kv, False)
+		Catch ex As System.Data.Common.DbException
+			Throw
 		Catch ex As Exception
 			exists = False
 		End Try

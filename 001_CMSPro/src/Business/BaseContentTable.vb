@@ -594,11 +594,13 @@ Namespace Business
 		End Sub
 
 		Public Shared Function DoesRecordExist(ByVal kv As KeyValue) As Boolean
-			' Only an exception from GetRecord turns this False, and any exception counts,
-			' including a failed connection. The returned record itself is never inspected.
+			' Only an exception from GetRecord turns this False; a database error, such as a failed
+			' connection, is passed on. The returned record itself is never inspected.
 			Dim ret As Boolean = True
 			Try
 				GetRecord(kv, False)
+			Catch ex As System.Data.Common.DbException
+				Throw
 			Catch ex As Exception
 				ret = False
 			End Try

@@ -380,10 +380,12 @@ Public Class BaseContentTypeTable
 	End Sub
 
 	Public Shared Function DoesRecordExist(ByVal kv As KeyValue) As Boolean
-		' Any exception from the lookup, not only a missing row, makes this return False.
+		' A database error from the lookup is passed on; any other exception makes this return False.
 		Dim result As Boolean = True
 		Try
 			GetRecord(kv, False)
+		Catch e As System.Data.Common.DbException
+			Throw
 		Catch e As Exception
 			result = False
 		End Try

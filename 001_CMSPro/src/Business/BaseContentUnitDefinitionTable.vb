@@ -371,14 +371,16 @@ Namespace Business
 
 
     ''' <summary>
-    ''' Existence is inferred from GetRecord throwing. Any exception, including a failed connection,
-    ''' yields False.
+    ''' Existence is inferred from GetRecord throwing. A database error, such as a failed
+    ''' connection, is passed on; any other exception yields False.
     ''' </summary>
     Public Shared Shadows Function DoesRecordExist(ByVal kv AS KeyValue) As Boolean
       Dim recordExists As Boolean = True
 
       Try
         GetRecord(kv, false)
+      Catch ex As System.Data.Common.DbException
+        Throw
       Catch ex As Exception
         recordExists = False
       End Try

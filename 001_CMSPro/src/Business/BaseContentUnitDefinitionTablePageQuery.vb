@@ -345,13 +345,15 @@ Namespace Business
         End Sub
 
         ''' <summary>
-        ''' Any exception from GetRecord counts as "not found", including connection or query
-        ''' errors, not just a missing key.
+        ''' A database error from GetRecord, such as a connection or query error, is passed on;
+        ''' any other exception counts as "not found".
         ''' </summary>
         Public Shared Function DoesRecordExist(ByVal kv As BaseClasses.Data.KeyValue) As Boolean
             Dim success As Boolean = True
             Try
                 GetRecord(kv, False)
+            Catch ex As System.Data.Common.DbException
+                Throw
             Catch
                 success = False
             End Try

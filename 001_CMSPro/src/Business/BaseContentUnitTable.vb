@@ -321,13 +321,15 @@ Namespace Business
 		End Sub
 		
 		''' <summary>
-		''' Any exception from the lookup, not only a missing row, is reported as False.
+		''' A database error from the lookup is passed on; any other exception is reported as False.
 		''' </summary>
 		Public Shared Function DoesRecordExist(ByVal kv As KeyValue) As Boolean
 			Dim result As Boolean = True
 
 			Try
 				GetRecord(kv, False)
+			Catch ex As System.Data.Common.DbException
+				Throw
 			Catch ex As Exception
 				result = False
 			End Try

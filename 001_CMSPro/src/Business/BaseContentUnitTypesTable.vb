@@ -448,11 +448,13 @@ Public Class BaseContentUnitTypesTable
     End Sub
 
     Public Shared Function DoesRecordExist(ByVal kv As BaseClasses.Data.KeyValue) As Boolean
-        ' Any exception from GetRecord counts as not found, not only a missing row.
+        ' A database error from GetRecord is passed on; any other exception counts as not found.
         Dim found As Boolean = True
 
         Try
             ContentUnitTypesTable.GetRecord(kv, False)
+        Catch ex As System.Data.Common.DbException
+            Throw
         Catch ex As Exception
             found = False
         End Try

@@ -507,12 +507,14 @@ End Function
 	''' <param name="kv">The key of the row to look for.</param>
     ''' 
 	Public Overloads Shared Function DoesRecordExist(kv As BaseClasses.Data.KeyValue) As Boolean
-		' Any exception raised by GetRecord counts as "not found" and yields False, whether the
-		' row is missing or the lookup failed for another reason.
+		' A database error raised by GetRecord is passed on; any other exception counts as "not
+		' found" and yields False.
 		Dim bRecordExists As Boolean = True
 		
 		Try
 			GetRecord(kv, false)
+		Catch e As System.Data.Common.DbException
+			Throw
 		Catch e As Exception
 			bRecordExists = false
 		End Try

@@ -278,9 +278,11 @@ Namespace Business
 
 		Public Shared Function DoesRecordExist(ByVal kv As KeyValue) As Boolean
 			Dim recordExist As Boolean = True
-			' Any exception counts as not found, including connection or query failures.
+			' A database error is passed on; any other exception counts as not found.
 			Try
 				GetRecord(kv, False)
+			Catch ex As System.Data.Common.DbException
+				Throw
 			Catch ex As Exception
 				recordExist = False
 			End Try

@@ -466,12 +466,15 @@ Public Class BaseShowContentUnitDefinitionTablePage1Query
 	''' Returns True if a record with the given key can be retrieved.
 	''' </summary>
     Public Shared Function DoesRecordExist(ByVal kv As BaseClasses.Data.KeyValue) As Boolean
-		' Only an exception from the fetch makes this return False. Any record that is returned
+		' Only an exception from the fetch other than a database error, which is passed on,
+		' makes this return False. Any record that is returned
 		' counts as existing. The fetch is immutable (bMutable False).
 		Dim result As Boolean = True
 		Try
 			GetRecord(kv, False)
 			
+		Catch ex As System.Data.Common.DbException
+			Throw
 		Catch 
 			result = False
 			

@@ -391,12 +391,14 @@ Public Class BaseUserRolesTable
         ''' <returns>True if the record exists, false otherwise.</returns>
 		Public Shared Function DoesRecordExist(ByVal kv As KeyValue) As Boolean
 
-			' Any exception from the lookup counts as "does not exist", including failures
-			' unrelated to the key.
+			' A database error from the lookup is passed on; any other exception counts as "does
+			' not exist".
 			Dim bRetval As Boolean = True
 
 			Try
 				GetRecord(kv, False)
+			Catch e As System.Data.Common.DbException
+				Throw
 			Catch e As Exception
 				bRetval = False
 			End Try

@@ -736,12 +736,14 @@ Namespace Business
     '''		Checks if a record with a given primary key exists.
     '''	</summary>
     Public Shared Function DoesRecordExist(ByVal kv As KeyValue) As Boolean
-        ' The result depends only on whether the lookup throws. Any exception, whatever its cause,
-        ' gives False. A lookup that returns without throwing gives True.
+        ' The result depends only on whether the lookup throws. A database error is passed on; any
+        ' other exception gives False. A lookup that returns without throwing gives True.
         Dim returnValue As Boolean = True
         
         Try
             UsersTable.GetRecord(kv, false)
+        Catch ex As System.Data.Common.DbException
+            Throw
         Catch ex As Exception
             returnValue = False
         End Try
