@@ -206,6 +206,7 @@ Public class BaseContentSectionsTableControlRow
                         If origLen > maxLen Then
                             origLen = maxLen
                         End If
+                        Dim valueIsCut As Boolean = Len(formattedValue) > maxLen
                         
                         ' Names of 100 or more characters become a link that shows the full value
                         ' in a rollover popup. The length is measured after HTML encoding, so "&"
@@ -218,7 +219,7 @@ Public class BaseContentSectionsTableControlRow
                                         "OnMouseOver='SaveMousePosition(event); delayRolloverPopup(""PageMethods.GetRecordFieldValue(\""CMSPro.Business.ContentSectionsTable, App_Code\"",\""" & _
                   Me.DataSource.GetID.ToString().Replace("\", "\\\\") & "\"", \""SectionName\"", \""Section Name\"", false, 200, 300, true, PopupDisplayWindowCallBackWith20);"", 500);'>" & _
                                         BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(formattedValue.Substring(0, origLen))
-                            If origLen = maxLen Then
+                            If valueIsCut Then
                                 formattedValue = formattedValue + "...</a>"
                             Else
                                 formattedValue = formattedValue + "</a>"

@@ -164,10 +164,10 @@ Public Class BaseContentSectionsRecordControl
 				If flen > 100 Then		' Display atmost 100 characters only.
 					flen = 100
 				End If
-				' flen reaches 100 both when the text was cut and when it is exactly 100
-				' characters long, so both cases get "...". The length counted is that of the
-				' HTML-encoded text, where "&" already takes 5 characters.
-				If flen = 100 Then
+				' Only text longer than 100 characters is cut and gets "..."; text of exactly 100
+				' is shown whole. The length counted is that of the HTML-encoded text, where "&"
+				' already takes 5 characters.
+				If Len(fvalue) > 100 Then
 					fvalue = NetUtils.EncodeStringForHtmlDisplay(fvalue.Substring(0, flen))
 					fvalue = fvalue & "..."
 				End If

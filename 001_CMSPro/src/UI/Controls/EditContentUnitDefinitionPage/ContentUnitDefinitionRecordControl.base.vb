@@ -138,7 +138,7 @@ Public Class BaseContentUnitDefinitionRecordControl
                     ' A value of 100 characters or more is cut to its first 100 and gets "..."
                     ' appended. A 150-character value shows as 103 characters, and one of exactly
                     ' 100 also gets the "...".
-                    If ContentUnitTypeLen = 100 Then
+                    If Len(ContentUnitTypeValue) > 100 Then
                         ContentUnitTypeValue = NetUtils.EncodeStringForHtmlDisplay(ContentUnitTypeValue.Substring(0, ContentUnitTypeLen))
                         ContentUnitTypeValue = ContentUnitTypeValue + "..."
                     End If

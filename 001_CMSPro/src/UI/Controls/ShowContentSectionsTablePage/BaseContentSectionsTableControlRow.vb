@@ -97,6 +97,7 @@ Public Class BaseContentSectionsTableControlRow
                     If i > 100 Then
                         i = 100
                     End If
+                    Dim valueIsCut As Boolean = Len(strSectionName) > 100
                     If Len(strSectionName) >= num Then
                         ' Names of 100 or more characters become a link that opens a delayed
                         ' rollover popup with the full value. The length is measured after HTML
@@ -109,9 +110,9 @@ Public Class BaseContentSectionsTableControlRow
                                     + Me.DataSource.GetID.ToString.Replace("\", "\\\\") _
                                     + ("\"", \""SectionName\"", \""Section Name\"", false, 200, 300, true, PopupDisplayWindowCallBackWith20);"", 500);'>" _
                                     + Utils.NetUtils.EncodeStringForHtmlDisplay(strSectionName.Substring(0, i)))
-                        ' In this branch the length is at least 100, so i has been clamped to 100
-                        ' and the ellipsis is added, even for a name of exactly 100 characters.
-                        If i = 100 Then
+                        ' In this branch the length is at least 100, so i has been clamped to 100;
+                        ' the ellipsis is added only when the name was longer and so was cut.
+                        If valueIsCut Then
                             strSectionName = (strSectionName + "...</a>")
                         Else 
                             strSectionName = (strSectionName + "</a>")

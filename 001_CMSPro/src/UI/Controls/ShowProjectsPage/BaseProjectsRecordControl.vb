@@ -95,7 +95,7 @@ Public Class BaseProjectsRecordControl
             If (DataSource.ProjectNameSpecified) Then
                 ' Length is measured after HtmlEncode, so "&" counts as five characters. A
                 ' 150-character encoded name shows its first 100 characters plus "...". A name of
-                ' exactly 100 characters also gets "...".
+                ' exactly 100 characters is shown whole.
                 Dim tmp As String = DataSource.Format(ProjectsTable.ProjectName)
                 tmp = System.Web.HttpUtility.HtmlEncode(tmp)
                 If Not tmp Is Nothing Then
@@ -104,7 +104,7 @@ Public Class BaseProjectsRecordControl
                         strLength = 100
                     End If
 
-                    If strLength = 100 Then
+                    If Len(tmp) > 100 Then
                         tmp = NetUtils.EncodeStringForHtmlDisplay(tmp.Substring(0, strLength))
                         tmp = tmp + "..."
                     End If
@@ -136,6 +136,7 @@ Public Class BaseProjectsRecordControl
                 If strLength > 100 Then
                     strLength = 100
                 End If
+                Dim valueIsCut As Boolean = Len(tmp) > 100
 
                     ' At 100 or more encoded characters the cut text is wrapped in a link.
                     ' Hovering calls PageMethods.GetRecordFieldValue to show the full ProjectURL
@@ -145,7 +146,7 @@ Public Class BaseProjectsRecordControl
                     ' quoted string nested inside another quoted script string inside an HTML
                     ' attribute.
                     tmp = "<a OnClick = 'gPersist=true;' OnMouseOut='detailRolloverPopupClose();'OnMouseOver='SaveMousePosition(event); delayRolloverPopup(""PageMethods.GetRecordFieldValue(\""CMSPro.Business.ProjectsTable, App_Code\"",\""" & Me.DataSource.GetID().ToString().Replace("\", "\\\\") & "\"", \""ProjectURL\"", \""" & "Project URL" & "\"", false, 200, 300, true, PopupDisplayWindowCallBackWith20);"", 500);'>" & NetUtils.EncodeStringForHtmlDisplay(tmp.Substring(0, strLength))
-                    If strLength = 100 Then tmp &= "...</a>" Else tmp &= "</a>"
+                    If valueIsCut Then tmp &= "...</a>" Else tmp &= "</a>"
                 ElseIf strLength = 100 Then
                     tmp = NetUtils.EncodeStringForHtmlDisplay(tmp.Substring(0, strLength))
                     tmp = tmp + "..."

@@ -91,16 +91,15 @@ Public Class BaseProjectsTableControlRow
 
                 ' Truncation counts characters of the HTML-encoded text, so an entity such as
                 ' "&amp;" counts as five. A 120-character encoded name shows its first 100
-                ' characters plus "...". A name of exactly 100 characters also gets "...".
+                ' characters plus "...". A name of exactly 100 characters is shown whole.
                 formattedValue = System.Web.HttpUtility.HtmlEncode(formattedValue)
 
                 If Not formattedValue Is Nothing Then
                     Dim stringLength As Integer = formattedValue.Length
-                    ' The result is capped at 100, so the check below is true whenever the encoded
-                    ' length is 100 or more.
+                    ' The result is capped at 100; only a longer encoded text is cut below.
                     If stringLength > 100 Then stringLength = 100
 
-                    If stringLength = 100 Then
+                    If Len(formattedValue) > 100 Then
                         formattedValue = NetUtils.EncodeStringForHtmlDisplay(formattedValue.Substring(0, stringLength))
                         formattedValue = formattedValue + "..."
                     End If
@@ -132,6 +131,7 @@ Public Class BaseProjectsTableControlRow
                     Dim maxLength As Integer = 100
                     length = formattedValue.Length
                     If length > 100 Then length = 100
+                    Dim valueIsCut As Boolean = Len(formattedValue) > 100
 
                     If formattedValue.Length >= maxLength Then 
                         ' Long URLs become a link whose hover popup fetches the full ProjectURL
@@ -139,7 +139,7 @@ Public Class BaseProjectsTableControlRow
                         ' evaluated later, so it passes through two levels of JavaScript string
                         ' escaping; each backslash is written as four, which ends up as one.
                         formattedValue = "<a OnClick = 'gPersist=true;' OnMouseOut='detailRolloverPopupClose();'OnMouseOver='SaveMousePosition(event); delayRolloverPopup(""PageMethods.GetRecordFieldValue(\""CMSPro.Business.ProjectsTable, App_Code\"",\""" & Me.DataSource.GetID.ToString().Replace("\", "\\\\") & "\"", \""ProjectURL\"", \""Project URL\"", false, 200, 300, true, PopupDisplayWindowCallBackWith20);"", 500);'>" & NetUtils.EncodeStringForHtmlDisplay(formattedValue.Substring(0, length))
-                        If length = 100 Then
+                        If valueIsCut Then
                             formattedValue = formattedValue + "...</a>"
                         Else
                             formattedValue = formattedValue + "</a>"

@@ -154,14 +154,14 @@ Public Overrides Sub DataBind()
             Dim formattedValue As String = Me.DataSource.Format(UserRolesTable.RoleID)
             ' The length is measured after HTML encoding, so each "&" counts as 5 characters
             ' ("&amp;"). For example, a 250-character result keeps its first 100 characters plus
-            ' "...". A result of exactly 100 characters also gets the suffix.
+            ' "...". A result of exactly 100 characters is shown whole.
             formattedValue = HttpUtility.HtmlEncode(formattedValue)
             If Not formattedValue Is Nothing Then
                 Dim popupThreshold As Integer = Len(formattedValue)
                 If popupThreshold > 100 Then
                     popupThreshold = 100
                 End If
-                If popupThreshold = 100 Then
+                If Len(formattedValue) > 100 Then
                     formattedValue = NetUtils.EncodeStringForHtmlDisplay(formattedValue.Substring(0, popupThreshold))
                     formattedValue &= "..."
                 End If

@@ -163,10 +163,10 @@ Public Class BaseUserRolesTableControlRow
                     If dlenValue > 100 Then dlenValue = 100 
  
                     ' Length is measured after HtmlEncode, so entities count in full: "&" becomes
-                    ' "&amp;" and counts as 5. Any encoded text of 100 characters or more is cut
+                    ' "&amp;" and counts as 5. Any encoded text longer than 100 characters is cut
                     ' to its first 100, re-encoded and given "...". A 150-character value shows
-                    ' 100 plus "...", and exactly 100 characters also gains "...".
-                    If dlenValue = 100 Then 
+                    ' 100 plus "...", and exactly 100 characters show whole.
+                    If Len(displayValue) > 100 Then 
                         displayValue = NetUtils.EncodeStringForHtmlDisplay(displayValue.Substring(0, dlenValue)) 
                         displayValue &= "..." 
                     End If 

@@ -95,6 +95,7 @@ Public Class BaseContentSectionsTableControlRow
                     If displayLength > 100 Then
                         displayLength = 100
                     End If
+                    Dim valueIsCut As Boolean = Len(formattedValue) > 100
                     ' Values of 100 characters or more are cut to 100, followed by "...". They are
                     ' wrapped in a link whose hover fetches the full SectionName by record ID.
                     ' Each backslash in the ID becomes four because the ID sits inside two levels
@@ -106,7 +107,7 @@ Public Class BaseContentSectionsTableControlRow
                            "delayRolloverPopup(""PageMethods.GetRecordFieldValue(\""" & _
                            "CMSPro.Business.ContentSectionsTable, App_Code" & "\"",\""" & Me.DataSource.GetID.ToString().Replace("\", "\\\\") & _
                            "\"", \""SectionName\"", \""Section Name\"", false, 200, 300, true, PopupDisplayWindowCallBackWith20);"", 500);'>" & Utils.NetUtils.EncodeStringForHtmlDisplay(formattedValue.Substring(0, displayLength))
-                        If displayLength = 100 Then
+                        If valueIsCut Then
                             formattedValue += "...</a>"
                         Else
                             formattedValue += "</a>"

@@ -71,7 +71,7 @@ If DataSource.emailSpecified Then
                 dataValueLength = 100
             End If
 
-            If dataValueLength = 100 Then
+            If Len(formattedValue) > 100 Then
                 formattedValue = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(formattedValue.Substring(0, dataValueLength))
                 formattedValue = formattedValue & "..."
             End If
@@ -108,6 +108,7 @@ If DataSource.fullnameSpecified Then
             If dataValueLength > 100 Then
                 dataValueLength = 100
             End If
+            Dim valueIsCut As Boolean = Len(formattedValue) > 100
 
             ' Long values get a link that shows the whole value in a popup.
             If Len(formattedValue) >= maxTextDatabaseLength Then
@@ -115,7 +116,7 @@ If DataSource.fullnameSpecified Then
                 ' that is itself inside a quoted script string, so it is unescaped twice. The
                 ' popup opens after a 500 ms hover delay.
                 formattedValue = "<a OnClick = 'gPersist=true;' OnMouseOut='detailRolloverPopupClose();'OnMouseOver='SaveMousePosition(event); delayRolloverPopup(" & Chr(34) & "PageMethods.GetRecordFieldValue(\""CMSPro.Business.UsersTable, App_Code\"",\""" & DataSource.GetID().ToString().Replace("\", "\\\\") & "\"", \""fullname\"", \""Full Name\"", false, 200, 300, true, PopupDisplayWindowCallBackWith20);" & Chr(34) & ", 500);'>" & BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(formattedValue.Substring(0, dataValueLength))
-                If dataValueLength = 100 Then
+                If valueIsCut Then
                     formattedValue = formattedValue & "...</a>"
                 Else
                     formattedValue = formattedValue & "</a>"
@@ -149,7 +150,7 @@ If DataSource.UserName0Specified Then
                 dataValueLength = 100
             End If
 
-            If dataValueLength = 100 Then
+            If Len(formattedValue) > 100 Then
                 formattedValue = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(formattedValue.Substring(0, dataValueLength))
                 formattedValue = formattedValue & "..."
             End If
