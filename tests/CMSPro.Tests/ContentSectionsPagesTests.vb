@@ -50,9 +50,11 @@ Public Class ContentSectionsPagesTests
 
     <Fact>
     Public Sub CompletionsOfferNamesWithAWordStartingWithTheText()
+        NewSection("Sub-Pages Index")
         Dim json As String = "{""prefixText"":""pa"",""count"":10}"
         Dim answer As String = SignedIn("editor").PageMethod(List, "GetAutoCompletionList_ContentSectionsSearchArea", json)
         Assert.Contains("""... Page""", answer)
+        Assert.Contains("""Sub-Pages Index""", answer)
         Assert.DoesNotContain("News", answer)
         Assert.Equal("{""d"":[]}", _site.NewSession().PageMethod(List, "GetAutoCompletionList_ContentSectionsSearchArea", json))
     End Sub

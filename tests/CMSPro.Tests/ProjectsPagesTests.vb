@@ -124,6 +124,15 @@ Public Class ProjectsPagesTests
     End Sub
 
     <Fact>
+    Public Sub ANameOfExactly100CharactersIsShownWholeOnTheView()
+        Dim name As String = New String("n"c, 100)
+        Dim web As WebSession = Admin()
+        web.Get("Projects/ShowProjectsPage.aspx?Projects=" & NewProject(name))
+        Assert.Contains(name & "<", web.Html)
+        Assert.DoesNotContain(name & "...", web.Html)
+    End Sub
+
+    <Fact>
     Public Sub ADeleteRemovesTheRow()
         Dim web As WebSession = Admin()
         Dim id As String = NewProject("To Be Deleted")
