@@ -173,7 +173,7 @@ Partial Public Class GenerateCode
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents ValidationSummary1 As Global.Sample.Web.UI.Compatibility.ValidationSummary
+    Protected WithEvents ValidationSummary1 As Global.System.Web.UI.WebControls.ValidationSummary
 
     '''<summary>
     '''Form1 control.

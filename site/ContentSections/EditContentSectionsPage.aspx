@@ -3,7 +3,6 @@
 <%@ Register TagPrefix="CMSPro" TagName="Menu" Src="../Shared/Menu.ascx" %>
 <%@ Register TagPrefix="CMSPro" TagName="Footer" Src="../Shared/Footer.ascx" %>
 <%@ Register TagPrefix="CMSPro" TagName="ThemeButton" Src="../Shared/ThemeButton.ascx" %>
-<%@ Register TagPrefix="Sample" Namespace="Sample.Web.UI.Compatibility" Assembly="Sample.Web.UI.Compatibility" %>
 <%@ Register TagPrefix="Ctl" Namespace="CMSPro.UI.Controls.EditContentSectionsPage" Assembly="App_Code" %>
 <!DOCTYPE html>
 <html>
@@ -40,7 +39,7 @@
     <CMSPro:ThemeButton id="CancelButton" runat="server" Text="Cancel" />
   </div>
   <CMSPro:Footer id="PageFooter" runat="server" />
-  <Sample:ValidationSummary id="ValidationSummary1" runat="server" />
+  <asp:ValidationSummary id="ValidationSummary1" runat="server" />
 </form>
 </body>
 </html>

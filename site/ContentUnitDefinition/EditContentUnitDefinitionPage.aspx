@@ -3,7 +3,6 @@
 <%@ Register TagPrefix="CMSPro" TagName="Menu" Src="../Shared/Menu.ascx" %>
 <%@ Register TagPrefix="CMSPro" TagName="Footer" Src="../Shared/Footer.ascx" %>
 <%@ Register TagPrefix="CMSPro" TagName="ThemeButton" Src="../Shared/ThemeButton.ascx" %>
-<%@ Register TagPrefix="Sample" Namespace="Sample.Web.UI.Compatibility" Assembly="Sample.Web.UI.Compatibility" %>
 <%@ Register TagPrefix="Ctl" Namespace="CMSPro.UI.Controls.EditContentUnitDefinitionPage" Assembly="App_Code" %>
 <!DOCTYPE html>
 <html>
@@ -58,7 +57,7 @@
     <CMSPro:ThemeButton id="CancelButton" runat="server" Text="Cancel" />
   </p>
   <CMSPro:Footer id="PageFooter" runat="server" />
-  <Sample:ValidationSummary id="ValidationSummary1" runat="server" />
+  <asp:ValidationSummary id="ValidationSummary1" runat="server" />
 </form>
 </body>
 </html>

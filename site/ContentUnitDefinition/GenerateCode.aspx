@@ -2,7 +2,6 @@
 <%@ Register TagPrefix="CMSPro" TagName="Header" Src="../Shared/Header.ascx" %>
 <%@ Register TagPrefix="CMSPro" TagName="Menu" Src="../Shared/Menu.ascx" %>
 <%@ Register TagPrefix="CMSPro" TagName="Footer" Src="../Shared/Footer.ascx" %>
-<%@ Register TagPrefix="Sample" Namespace="Sample.Web.UI.Compatibility" Assembly="Sample.Web.UI.Compatibility" %>
 <%@ Register TagPrefix="BaseClasses" Namespace="BaseClasses.Web.UI.WebControls" Assembly="BaseClasses" %>
 <!DOCTYPE html>
 <html>
@@ -27,7 +26,7 @@
   <p><asp:Literal id="ltCodeBehindC2Title" runat="server" /></p>
   <asp:TextBox id="txtCodeBehindCodeC2" runat="server" TextMode="MultiLine" ReadOnly="true" Rows="12" Columns="100" />
   <CMSPro:Footer id="PageFooter" runat="server" />
-  <Sample:ValidationSummary id="ValidationSummary1" runat="server" />
+  <asp:ValidationSummary id="ValidationSummary1" runat="server" />
 </form>
 </body>
 </html>

@@ -4,7 +4,6 @@
 <%@ Register TagPrefix="CMSPro" TagName="Footer" Src="../Shared/Footer.ascx" %>
 <%@ Register TagPrefix="CMSPro" TagName="ThemeButton" Src="../Shared/ThemeButton.ascx" %>
 <%@ Register TagPrefix="BaseClasses" Namespace="BaseClasses.Web.UI.WebControls" Assembly="BaseClasses" %>
-<%@ Register TagPrefix="Sample" Namespace="Sample.Web.UI.Compatibility" Assembly="Sample.Web.UI.Compatibility" %>
 <%@ Register TagPrefix="Ctl" Namespace="CMSPro.UI.Controls.EditProjectsPage" Assembly="App_Code" %>
 <!DOCTYPE html>
 <html>
@@ -35,7 +34,7 @@
     <CMSPro:ThemeButton id="SaveButton" runat="server" Text="Save" />
     <CMSPro:ThemeButton id="CancelButton" runat="server" Text="Cancel" />
   </p>
-  <Sample:ValidationSummary id="ValidationSummary1" runat="server" />
+  <asp:ValidationSummary id="ValidationSummary1" runat="server" />
   <CMSPro:Footer id="PageFooter" runat="server" />
 </form>
 </body>

@@ -4,7 +4,6 @@
 <%@ Register TagPrefix="CMSPro" TagName="Footer" Src="../Shared/Footer.ascx" %>
 <%@ Register TagPrefix="CMSPro" TagName="Pagination" Src="../Shared/Pagination.ascx" %>
 <%@ Register TagPrefix="BaseClasses" Namespace="BaseClasses.Web.UI.WebControls" Assembly="BaseClasses" %>
-<%@ Register TagPrefix="Sample" Namespace="Sample.Web.UI.Compatibility" Assembly="Sample.Web.UI.Compatibility" %>
 <%@ Register TagPrefix="Ctl" Namespace="CMSPro.UI.Controls.ShowProjectsTablePage" Assembly="App_Code" %>
 <!DOCTYPE html>
 <html>
@@ -45,7 +44,7 @@
     <CMSPro:Pagination id="ProjectsPagination" runat="server" />
   </Ctl:ProjectsTableControl>
   <CMSPro:Footer id="PageFooter" runat="server" />
-  <Sample:ValidationSummary id="ValidationSummary1" runat="server" />
+  <asp:ValidationSummary id="ValidationSummary1" runat="server" />
 </form>
 </body>
 </html>

@@ -3,7 +3,6 @@
 <%@ Register TagPrefix="CMSPro" TagName="Menu" Src="../Shared/Menu.ascx" %>
 <%@ Register TagPrefix="CMSPro" TagName="Footer" Src="../Shared/Footer.ascx" %>
 <%@ Register TagPrefix="CMSPro" TagName="ThemeButton" Src="../Shared/ThemeButton.ascx" %>
-<%@ Register TagPrefix="Sample" Namespace="Sample.Web.UI.Compatibility" Assembly="Sample.Web.UI.Compatibility" %>
 <%@ Register TagPrefix="Ctl" Namespace="CMSPro.UI.Controls.AddUserRolesPage" Assembly="App_Code" %>
 <%-- Event validation is off: the "+" popups put the new user or project into the lists in the browser. --%>
 <!DOCTYPE html>
@@ -46,7 +45,7 @@
     <CMSPro:ThemeButton id="SaveButton" runat="server" Text="Save" />
     <CMSPro:ThemeButton id="CancelButton" runat="server" Text="Cancel" />
   </p>
-  <Sample:ValidationSummary id="ValidationSummary1" runat="server" />
+  <asp:ValidationSummary id="ValidationSummary1" runat="server" />
   <CMSPro:Footer id="PageFooter" runat="server" />
 </form>
 </body>

@@ -2,7 +2,6 @@
 <%@ Register TagPrefix="CMSPro" TagName="Header" Src="../Shared/Header.ascx" %>
 <%@ Register TagPrefix="CMSPro" TagName="Menu" Src="../Shared/Menu.ascx" %>
 <%@ Register TagPrefix="CMSPro" TagName="Footer" Src="../Shared/Footer.ascx" %>
-<%@ Register TagPrefix="Sample" Namespace="Sample.Web.UI.Compatibility" Assembly="Sample.Web.UI.Compatibility" %>
 <%@ Register TagPrefix="Ctl" Namespace="CMSPro.UI.Controls.ShowUserRolesPage" Assembly="App_Code" %>
 <!DOCTYPE html>
 <html>
@@ -34,7 +33,7 @@
   </Ctl:UserRolesRecordControl>
   <p><asp:HyperLink id="BackLink" runat="server" NavigateUrl="ShowUserRolesTablePage.aspx" Text="Back to the user roles" /></p>
   <CMSPro:Footer id="PageFooter" runat="server" />
-  <Sample:ValidationSummary id="ValidationSummary1" runat="server" />
+  <asp:ValidationSummary id="ValidationSummary1" runat="server" />
 </form>
 </body>
 </html>
