@@ -64,10 +64,10 @@ Public Class ContentSectionsPagesTests
         Dim s As WebSession = SignedIn("manager")
         s.Get(List)
         s.ClickImage("ContentSectionsNewButton")
-        s.Submit(s.FieldName("SectionName"), "Issue6 Added", s.FieldName("ContentOwner"), "3", "__EVENTTARGET", "SaveButton$Button", "__EVENTARGUMENT", "")
+        s.Submit(s.FieldName("SectionName"), "Form Section Added", s.FieldName("ContentOwner"), "3", "__EVENTTARGET", "SaveButton$Button", "__EVENTARGUMENT", "")
         Assert.EndsWith(List, s.Url.AbsolutePath)
-        Assert.Equal("1|3", _site.Scalar("SELECT ProjectID || '|' || ContentOwner FROM ContentSections WHERE SectionName = 'Issue6 Added'"))
-        Assert.Contains("<td>Issue6 Added</td>", Search(s, "Issue6 Added"))
+        Assert.Equal("1|3", _site.Scalar("SELECT ProjectID || '|' || ContentOwner FROM ContentSections WHERE SectionName = 'Form Section Added'"))
+        Assert.Contains("<td>Form Section Added</td>", Search(s, "Form Section Added"))
     End Sub
 
     <Fact>
@@ -82,13 +82,13 @@ Public Class ContentSectionsPagesTests
 
     <Fact>
     Public Sub EditStoresNameAndOwner()
-        Dim id As String = NewSection("Issue6 Edit Me")
+        Dim id As String = NewSection("Form Section Edit Me")
         Dim s As WebSession = SignedIn("manager")
-        Search(s, "Issue6 Edit Me")
+        Search(s, "Form Section Edit Me")
         s.ClickImage("ContentSectionsRowEditButton")
-        Assert.Equal("Issue6 Edit Me", s.FormValues()(s.FieldName("SectionName")))
-        s.Submit(s.FieldName("SectionName"), "Issue6 Edited", s.FieldName("ContentOwner"), "4", "__EVENTTARGET", "SaveButton$Button", "__EVENTARGUMENT", "")
-        Assert.Equal("Issue6 Edited|4", _site.Scalar("SELECT SectionName || '|' || ContentOwner FROM ContentSections WHERE ContentSectionID = " & id))
+        Assert.Equal("Form Section Edit Me", s.FormValues()(s.FieldName("SectionName")))
+        s.Submit(s.FieldName("SectionName"), "Form Section Edited", s.FieldName("ContentOwner"), "4", "__EVENTTARGET", "SaveButton$Button", "__EVENTARGUMENT", "")
+        Assert.Equal("Form Section Edited|4", _site.Scalar("SELECT SectionName || '|' || ContentOwner FROM ContentSections WHERE ContentSectionID = " & id))
     End Sub
 
     <Fact>
@@ -115,11 +115,11 @@ Public Class ContentSectionsPagesTests
 
     <Fact>
     Public Sub DeleteRemovesTheRow()
-        Dim id As String = NewSection("Issue6 Delete Me")
+        Dim id As String = NewSection("Form Section Delete Me")
         Dim s As WebSession = SignedIn("admin")
-        Search(s, "Issue6 Delete Me")
+        Search(s, "Form Section Delete Me")
         Dim html As String = s.ClickImage("ContentSectionsRowDeleteButton")
-        Assert.DoesNotContain("<td>Issue6 Delete Me</td>", html)
+        Assert.DoesNotContain("<td>Form Section Delete Me</td>", html)
         Assert.Equal("0", _site.Scalar("SELECT COUNT(*) FROM ContentSections WHERE ContentSectionID = " & id))
     End Sub
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Issue 4 over HTTP: signing in, the page-level access check and the menu.
+''' Over HTTP: signing in, the page-level access check and the menu.
 ''' </summary>
 <Collection("Site")>
 Public Class SignInTests
