@@ -1,5 +1,3 @@
-Imports BaseClasses.Utils
-
 ''' <summary>
 ''' The business and data layers on a fresh demo database, called as the pages call them.
 ''' </summary>

@@ -1,5 +1,3 @@
-Imports System.Collections.Generic
-
 ''' <summary>
 ''' The content unit definition pages, GenerateCode and the licence registration page, driven
 ''' over HTTP as a signed-in user would.

@@ -1,7 +1,5 @@
-Imports System.Collections.Generic
-
 ''' <summary>
-''' Issue 5 over HTTP: the four Projects pages. Rows a test changes are its own (added through
+''' The four Projects pages over HTTP. Rows a test changes are its own (added through
 ''' the form or inserted here); the demo projects are only read.
 ''' </summary>
 <Collection("Site")>

@@ -1,6 +1,3 @@
-Imports System.Web
-Imports CMSPro.UI
-
 ''' <summary>
 ''' The rules the pages rest on: filling redirect URLs from a record control's record, and the
 ''' control-level role check of the base page.

@@ -1,5 +1,3 @@
-Imports System.Collections.Generic
-
 ''' <summary>
 ''' A browser-like client: keeps cookies, follows redirects, and posts a page's form back with
 ''' the values a browser would send (hidden fields, text, checked boxes, selected options).

@@ -8,9 +8,6 @@
 ' BaseClasses.[Global] closes a scope left open at the end of a request.
 ' Connection strings: ConfigurationManager.ConnectionStrings(name); "|DataDirectory|" and a leading
 ' "~/" in the Data Source are resolved to the web application's App_Data folder / root.
-Imports System.Collections.Generic
-Imports System.Configuration
-Imports Mono.Data.Sqlite
 
 Namespace BaseClasses.Utils
 

@@ -1,6 +1,5 @@
 ' Stand-in for the generator's runtime library BaseClasses, written from its callers (CMSPro).
 ' Helpers of the generated controls: control lookup, alerts, drop-down lists, field look-ups.
-Imports BaseClasses.Data
 
 Namespace BaseClasses.Utils
 
