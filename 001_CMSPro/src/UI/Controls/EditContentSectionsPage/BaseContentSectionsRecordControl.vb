@@ -304,15 +304,15 @@ Public Class BaseContentSectionsRecordControl
 		' In word-start mode, a match not at index 0 counts only when it follows a match of
 		' AutoTypeAheadWordSeparators. replaceWordStartIndex then moves to that match.
 		If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And replaceWordStartIndex <> 0 Then
-			Dim regexAddressHabitatString2 As Regex = New Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), RegexOptions.IgnoreCase)
-			If regexAddressHabitatString2.IsMatch(resultItem) Then
-				replaceWordStartIndex = regexAddressHabitatString2.Match(resultItem).Index
+			Dim wordStartRegex As Regex = New Regex(AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), RegexOptions.IgnoreCase)
+			If wordStartRegex.IsMatch(resultItem) Then
+				replaceWordStartIndex = wordStartRegex.Match(resultItem).Index
 				isWordMatch = True
 			End If
 			If resultItem.Chars(replaceWordStartIndex).ToString() <> " " Then
-				Dim regexAddressHabitatString3 As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), RegexOptions.IgnoreCase)
-				If regexAddressHabitatString3.IsMatch(resultItem) Then
-					replaceWordStartIndex = regexAddressHabitatString3.Match(resultItem).Index
+				Dim wordRunRegex As Regex = New Regex("\S*" & AutoTypeAheadWordSeparators & System.Text.RegularExpressions.Regex.Escape(prefixText), RegexOptions.IgnoreCase)
+				If wordRunRegex.IsMatch(resultItem) Then
+					replaceWordStartIndex = wordRunRegex.Match(resultItem).Index
 					isWordMatch = True
 				End If
 			End If

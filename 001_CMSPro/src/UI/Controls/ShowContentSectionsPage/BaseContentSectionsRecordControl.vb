@@ -287,14 +287,14 @@ Public Class BaseContentSectionsRecordControl
 
     ''' <summary>
     ''' Returns True only when a new formatted string was added to resultList. A duplicate or a
-    ''' non-matching item returns False. hasMatch is the case-insensitive index of prefixText, or -1
+    ''' non-matching item returns False. matchIndex is the case-insensitive index of prefixText, or -1
     ''' when absent.
     ''' </summary>
     Public Overridable Function FormatSuggestions(ByVal prefixText As String, ByVal resultItem As String, ByVal columnLength As Integer, ByVal AutoTypeAheadDisplayFoundText As String, ByVal autoTypeAheadSearch As String, ByVal AutoTypeAheadWordSeparators As String, ByVal resultList As ArrayList) As Boolean
         ' has match returns the start index of the match for reformatting based on the string when Starts With, All Words Starting With or
         ' Anywhere in the String should be used
 
-        Dim hasMatch As Integer = StringUtils.InvariantLCase(resultItem).IndexOf(StringUtils.InvariantLCase(prefixText))
+        Dim matchIndex As Integer = StringUtils.InvariantLCase(resultItem).IndexOf(StringUtils.InvariantLCase(prefixText))
 
         Dim formattedString As String = ""
         Dim isMatchFound As Boolean = False
@@ -302,19 +302,19 @@ Public Class BaseContentSectionsRecordControl
 
         ' In word-start mode, the separator pattern is searched only when the prefix is not
         ' already at index 0.
-        If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not hasMatch = 0 Then
+        If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("wordsstartingwithsearchstring") And Not matchIndex = 0 Then
             Dim RegExp As New Text.RegularExpressions.Regex(AutoTypeAheadWordSeparators & Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
             If RegExp.IsMatch(resultItem) Then
-                hasMatch = RegExp.Match(resultItem).Index
+                matchIndex = RegExp.Match(resultItem).Index
                 isMatchFound = True
             End If
 
             ' Check if there are any matches where a whole word is typed in, only find matches where last word contains
             ' the search string
-            If resultItem(hasMatch).ToString() <> " " Then
+            If resultItem(matchIndex).ToString() <> " " Then
                 Dim RegExp2 As New Text.RegularExpressions.Regex("\S*" & AutoTypeAheadWordSeparators & Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If RegExp2.IsMatch(resultItem) Then
-                    hasMatch = RegExp2.Match(resultItem).Index
+                    matchIndex = RegExp2.Match(resultItem).Index
                     isMatchFound = True
                 End If
             End If
@@ -322,28 +322,28 @@ Public Class BaseContentSectionsRecordControl
 
         ' The item is used when it starts with the prefix, when a word-start match was found, or
         ' in anywhere-in-string mode.
-        If hasMatch = 0 Or isMatchFound = True Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
+        If matchIndex = 0 Or isMatchFound = True Or StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") Then
             If StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atbeginningofmatchedstring") Then
                 Dim regMatchWholeWord As New Text.RegularExpressions.Regex("\S*" & Text.RegularExpressions.Regex.Escape(prefixText), Text.RegularExpressions.RegexOptions.IgnoreCase)
                 If StringUtils.InvariantLCase(autoTypeAheadSearch).Equals("anywhereinstring") AndAlso regMatchWholeWord.IsMatch(resultItem) Then
-                    hasMatch = regMatchWholeWord.Match(resultItem).Index
+                    matchIndex = regMatchWholeWord.Match(resultItem).Index
                     isMatchFound = True
                 End If
                 ' Example: columnLength 20, a 50-character item and a match at 10 give 40 > 20.
                 ' The result is "..." plus 14 characters from index 10 plus "...", which is 20 in
                 ' all.
-                If Len(resultItem) - hasMatch <= columnLength Then
-                    If hasMatch = 0 Then
+                If Len(resultItem) - matchIndex <= columnLength Then
+                    If matchIndex = 0 Then
                         formattedString = resultItem
                     Else
-                        formattedString = "..." + resultItem.Substring(hasMatch, Len(resultItem) - hasMatch)
+                        formattedString = "..." + resultItem.Substring(matchIndex, Len(resultItem) - matchIndex)
                     End If
-                ElseIf hasMatch = 0 Then
+                ElseIf matchIndex = 0 Then
                     ' A match at the start keeps the first columnLength - 3 characters so that,
                     ' with "...", the text fits columnLength.
-                    formattedString = resultItem.Substring(hasMatch, columnLength - 3) + "..."
+                    formattedString = resultItem.Substring(matchIndex, columnLength - 3) + "..."
                 Else
-                    formattedString = "..." + resultItem.Substring(hasMatch, columnLength - 6) + "..."
+                    formattedString = "..." + resultItem.Substring(matchIndex, columnLength - 6) + "..."
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("inmiddleofmatchedstring") Then
                 ' "/" gives a Double that is rounded to even when stored as Integer: 25 gives 12
@@ -351,44 +351,44 @@ Public Class BaseContentSectionsRecordControl
                 Dim middleLength As Integer = columnLength / 2
                 If Len(resultItem) <= columnLength Then
                     formattedString = resultItem
-                ElseIf (hasMatch + Len(prefixText)) = columnLength Then
+                ElseIf (matchIndex + Len(prefixText)) = columnLength Then
                     formattedString = resultItem.Substring(0, columnLength) + "..."
-                ElseIf Len(resultItem) - hasMatch < middleLength Then
+                ElseIf Len(resultItem) - matchIndex < middleLength Then
                     formattedString = "..." + resultItem.Substring(Len(resultItem) - columnLength, columnLength)
-                ElseIf hasMatch <= middleLength Then
+                ElseIf matchIndex <= middleLength Then
                     formattedString = resultItem.Substring(0, columnLength) + "..."
                 Else
                     ' The window starts middleLength characters before the match. Example:
-                    ' columnLength 20, hasMatch 30, length 60 gives "..." plus characters 20 to 39
+                    ' columnLength 20, matchIndex 30, length 60 gives "..." plus characters 20 to 39
                     ' plus "...", with the match 10 characters into the window.
-                    formattedString = "..." + resultItem.Substring(hasMatch - middleLength, columnLength) + "..."
+                    formattedString = "..." + resultItem.Substring(matchIndex - middleLength, columnLength) + "..."
                 End If
             ElseIf StringUtils.InvariantLCase(AutoTypeAheadDisplayFoundText).Equals("atendofmatchedstring") Then
-                ' This moves hasMatch to the first whitespace after the matched text, i.e. the end
+                ' This moves matchIndex to the first whitespace after the matched text, i.e. the end
                 ' of the matched word, or to the end of the string.
                 Dim regMatchEndOfWord As New Text.RegularExpressions.Regex("\s", Text.RegularExpressions.RegexOptions.IgnoreCase)
-                If regMatchEndOfWord.IsMatch(resultItem, hasMatch + Len(prefixText)) Then
-                    hasMatch = regMatchEndOfWord.Match(resultItem, hasMatch + Len(prefixText)).Index
+                If regMatchEndOfWord.IsMatch(resultItem, matchIndex + Len(prefixText)) Then
+                    matchIndex = regMatchEndOfWord.Match(resultItem, matchIndex + Len(prefixText)).Index
                 Else
-                    hasMatch = resultItem.Length
+                    matchIndex = resultItem.Length
                 End If
-                If hasMatch > Len(resultItem) Then
-                    hasMatch = Len(resultItem)
+                If matchIndex > Len(resultItem) Then
+                    matchIndex = Len(resultItem)
                 End If
                 ' if the whole word is less than the max column length then don't truncate string 
-                If hasMatch <= columnLength Then
-                    If hasMatch = Len(resultItem) Then
-                        formattedString = resultItem.Substring(0, hasMatch)
+                If matchIndex <= columnLength Then
+                    If matchIndex = Len(resultItem) Then
+                        formattedString = resultItem.Substring(0, matchIndex)
                     Else
-                        formattedString = resultItem.Substring(0, hasMatch) + "..."
+                        formattedString = resultItem.Substring(0, matchIndex) + "..."
                     End If
-                ElseIf hasMatch = Len(resultItem) Then
+                ElseIf matchIndex = Len(resultItem) Then
 
-                    formattedString = "..." + resultItem.Substring(hasMatch - (columnLength - 3), columnLength - 3)
+                    formattedString = "..." + resultItem.Substring(matchIndex - (columnLength - 3), columnLength - 3)
                 Else
                     ' The text ends at the end of the matched word. Example: columnLength 20 and a
                     ' word ending at 40 give "..." plus characters 26 to 39 plus "...".
-                    formattedString = "..." + resultItem.Substring(hasMatch - (columnLength - 6), columnLength - 6) + "..."
+                    formattedString = "..." + resultItem.Substring(matchIndex - (columnLength - 6), columnLength - 6) + "..."
                 End If
             End If
 

@@ -157,12 +157,12 @@ Public Overrides Sub DataBind()
             ' "...". A result of exactly 100 characters is shown whole.
             formattedValue = HttpUtility.HtmlEncode(formattedValue)
             If Not formattedValue Is Nothing Then
-                Dim popupThreshold As Integer = Len(formattedValue)
-                If popupThreshold > 100 Then
-                    popupThreshold = 100
+                Dim displayLength As Integer = Len(formattedValue)
+                If displayLength > 100 Then
+                    displayLength = 100
                 End If
                 If Len(formattedValue) > 100 Then
-                    formattedValue = NetUtils.EncodeStringForHtmlDisplay(formattedValue.Substring(0, popupThreshold))
+                    formattedValue = NetUtils.EncodeStringForHtmlDisplay(formattedValue.Substring(0, displayLength))
                     formattedValue &= "..."
                 End If
             End If
