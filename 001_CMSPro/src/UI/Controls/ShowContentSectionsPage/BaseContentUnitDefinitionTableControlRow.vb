@@ -121,30 +121,30 @@ Public Class BaseContentUnitDefinitionTableControlRow
                 formattedValue = System.Web.HttpUtility.HtmlEncode(formattedValue)
 
                 If (Not formattedValue Is Nothing) Then
-                    ' Example: a 150-character value gives displayIndex 100. It shows as a hover
+                    ' Example: a 150-character value gives displayLength 100. It shows as a hover
                     ' link with the first 100 characters plus "...", and the popup fetches the
                     ' full field. Length is counted after HtmlEncode, so "&" counts as five
                     ' characters. A value of exactly 100 gets no "...".
                     Dim maxLength As Integer = 100
-                    Dim displayIndex As Integer = Len(formattedValue)
-                    If (displayIndex > System.Convert.ToInt32(100)) Then
-                        displayIndex = System.Convert.ToInt32(100)
+                    Dim displayLength As Integer = Len(formattedValue)
+                    If (displayLength > maxLength) Then
+                        displayLength = maxLength
                     End If
-                    Dim valueIsCut As Boolean = Len(formattedValue) > 100
+                    Dim valueIsCut As Boolean = Len(formattedValue) > maxLength
                     ' To Enable auto popup durin export all rows.
                     If (Len(formattedValue) >= maxLength) Then
                         ' Each backslash in the id becomes four. The id sits inside two nested
                         ' script string literals, and each level halves them, so one backslash
                         ' reaches GetRecordFieldValue.
-                        formattedValue = "<a OnClick = 'gPersist=true;' OnMouseOut='detailRolloverPopupClose();'OnMouseOver='SaveMousePosition(event); delayRolloverPopup(""PageMethods.GetRecordFieldValue(\""" & "CMSPro.Business.ContentUnitDefinitionTable, App_Code" & "\"",\""" & Me.DataSource.GetID.ToString().Replace("\", "\\\\") & "\"", \""" & "ContentUnitDescription" & "\"", \""" & "Content Unit Description" & "\"", " & "false" & ", " & "200" & ", " & "300" & ", " & "true" & ", PopupDisplayWindowCallBackWith" & 20 & ");"", 500);'>" & BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(formattedValue.Substring(0, displayIndex))
+                        formattedValue = "<a OnClick = 'gPersist=true;' OnMouseOut='detailRolloverPopupClose();'OnMouseOver='SaveMousePosition(event); delayRolloverPopup(""PageMethods.GetRecordFieldValue(\""" & "CMSPro.Business.ContentUnitDefinitionTable, App_Code" & "\"",\""" & Me.DataSource.GetID.ToString().Replace("\", "\\\\") & "\"", \""" & "ContentUnitDescription" & "\"", \""" & "Content Unit Description" & "\"", " & "false" & ", " & "200" & ", " & "300" & ", " & "true" & ", PopupDisplayWindowCallBackWith" & 20 & ");"", 500);'>" & BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(formattedValue.Substring(0, displayLength))
                         If valueIsCut Then
                             formattedValue = formattedValue + "...</a>"
                         Else
                             formattedValue = formattedValue + "</a>"
                         End If
                     Else
-                        If displayIndex = 100 Then
-                            formattedValue = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(formattedValue.Substring(0, displayIndex))
+                        If displayLength = 100 Then
+                            formattedValue = BaseClasses.Utils.NetUtils.EncodeStringForHtmlDisplay(formattedValue.Substring(0, displayLength))
                             formattedValue = formattedValue + "..."
                         End If
                     End If

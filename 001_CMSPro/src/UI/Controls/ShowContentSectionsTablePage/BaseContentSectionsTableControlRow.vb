@@ -97,7 +97,7 @@ Public Class BaseContentSectionsTableControlRow
                     If i > 100 Then
                         i = 100
                     End If
-                    Dim valueIsCut As Boolean = Len(strSectionName) > 100
+                    Dim valueIsCut As Boolean = Len(strSectionName) > num
                     If Len(strSectionName) >= num Then
                         ' Names of 100 or more characters become a link that opens a delayed
                         ' rollover popup with the full value. The length is measured after HTML

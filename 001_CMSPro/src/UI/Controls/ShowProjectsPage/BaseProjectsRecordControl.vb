@@ -136,7 +136,7 @@ Public Class BaseProjectsRecordControl
                 If strLength > 100 Then
                     strLength = 100
                 End If
-                Dim valueIsCut As Boolean = Len(tmp) > 100
+                Dim valueIsCut As Boolean = Len(tmp) > displaySize
 
                     ' At 100 or more encoded characters the cut text is wrapped in a link.
                     ' Hovering calls PageMethods.GetRecordFieldValue to show the full ProjectURL

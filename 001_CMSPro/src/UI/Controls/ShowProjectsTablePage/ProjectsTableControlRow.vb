@@ -131,7 +131,7 @@ Public Class BaseProjectsTableControlRow
                     Dim maxLength As Integer = 100
                     length = formattedValue.Length
                     If length > 100 Then length = 100
-                    Dim valueIsCut As Boolean = Len(formattedValue) > 100
+                    Dim valueIsCut As Boolean = Len(formattedValue) > maxLength
 
                     If formattedValue.Length >= maxLength Then 
                         ' Long URLs become a link whose hover popup fetches the full ProjectURL

@@ -95,7 +95,7 @@ Public Class BaseContentSectionsTableControlRow
                     If displayLength > 100 Then
                         displayLength = 100
                     End If
-                    Dim valueIsCut As Boolean = Len(formattedValue) > 100
+                    Dim valueIsCut As Boolean = Len(formattedValue) > maxSize
                     ' Values of 100 characters or more are cut to 100, followed by "...". They are
                     ' wrapped in a link whose hover fetches the full SectionName by record ID.
                     ' Each backslash in the ID becomes four because the ID sits inside two levels

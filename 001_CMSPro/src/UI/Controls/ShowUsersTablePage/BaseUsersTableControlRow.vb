@@ -108,7 +108,7 @@ If DataSource.fullnameSpecified Then
             If dataValueLength > 100 Then
                 dataValueLength = 100
             End If
-            Dim valueIsCut As Boolean = Len(formattedValue) > 100
+            Dim valueIsCut As Boolean = Len(formattedValue) > maxTextDatabaseLength
 
             ' Long values get a link that shows the whole value in a popup.
             If Len(formattedValue) >= maxTextDatabaseLength Then
