@@ -102,6 +102,14 @@ Public Class ProjectsPagesTests
         Save(web, "Edited Twice", "http://late.example.com/")
         Assert.Contains("changed by another user", web.Html)
         Assert.Equal("http://meanwhile.example.com/", _site.Scalar("SELECT ProjectURL FROM Projects WHERE ProjectID = " & id))
+        ' A form posted without a button and sent again (F5) shows the stored record; a save from there goes through.
+        Dim refused As String = web.Html
+        web.Submit()
+        web.Html = refused
+        web.Submit()
+        Assert.Contains("http://meanwhile.example.com/", web.Html)
+        Save(web, "Edited Twice", "http://late.example.com/")
+        Assert.Equal("http://late.example.com/", _site.Scalar("SELECT ProjectURL FROM Projects WHERE ProjectID = " & id))
     End Sub
 
     <Fact>

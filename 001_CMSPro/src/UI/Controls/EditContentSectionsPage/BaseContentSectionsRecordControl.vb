@@ -123,8 +123,8 @@ Public Class BaseContentSectionsRecordControl
 		' then format the value for display.  If no value is specified, use the default value (formatted).
 
 		If (Not DataSource.GetCheckSumValue Is Nothing) Then
-			' The checksum is only set when empty. The value captured on first display survives
-			' postbacks through view state, and later reloads do not overwrite it.
+			' The checksum is only set when empty. The value captured on display survives
+			' postbacks through view state, until a reload in PreRender clears it.
 			If (Me.CheckSum Is Nothing OrElse (Me.CheckSum.Trim = "")) Then
 				Me.CheckSum = DataSource.GetCheckSumValue.Value
 			End If
@@ -216,7 +216,7 @@ Public Class BaseContentSectionsRecordControl
 		' The comparison and the save below both work on that fresh copy.
 		Me.LoadData()
 
-		' The checksum captured when the record was first shown is compared with the one just
+		' The checksum captured when the record was shown is compared with the one just
 		' reloaded. A mismatch means the stored row changed since then, so the save stops before
 		' any field is copied. The check is skipped when either checksum is Nothing.
 		If Not DataSource.GetCheckSumValue Is Nothing AndAlso Not Me.CheckSum Is Nothing AndAlso (Me.CheckSum <> DataSource.GetCheckSumValue.Value) Then
@@ -481,6 +481,8 @@ Public Class BaseContentSectionsRecordControl
 			' exception here becomes a script alert, and the transaction is ended in every case.
 			If Not Me.Page.ErrorOnPage AndAlso (Me.Page.IsPageRefresh OrElse Me.DataChanged OrElse Me.ResetData) Then
 				' Re-load the data and update the web page if necessary.
+				' The reload shows the stored record, so its checksum is taken again.
+				Me.CheckSum = ""
 				Me.LoadData()
 				Me.DataBind()
 			End If

@@ -95,7 +95,7 @@ Namespace UI.Controls.EditContentUnitDefinitionPage
       End If
 
 			' The checksum is taken only while empty, so it keeps the value from when the row was
-			' first shown and is not refreshed by later reloads. SaveData compares against it.
+			' shown and is not refreshed by later binds. SaveData compares against it.
 			If Not Me.DataSource.GetCheckSumValue Is Nothing Then
 				If Me.CheckSum Is Nothing OrElse Me.CheckSum.Trim = "" Then
 					Me.CheckSum = Me.DataSource.GetCheckSumValue.Value
@@ -235,6 +235,8 @@ Namespace UI.Controls.EditContentUnitDefinitionPage
         ' after a failed save or delete.
         DbUtils.StartTransaction
         If Not Me.Page.ErrorOnPage AndAlso (Me.Page.IsPageRefresh OrElse Me.DataChanged OrElse Me.ResetData) Then
+          ' The reload shows the stored record, so its checksum is taken again.
+          Me.CheckSum = ""
           Me.LoadData
           Me.DataBind
         End If

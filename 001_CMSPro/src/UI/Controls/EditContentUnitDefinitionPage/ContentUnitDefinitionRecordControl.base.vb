@@ -90,7 +90,7 @@ Public Class BaseContentUnitDefinitionRecordControl
             End If
 
             ' CheckSum is filled only when it is empty. Across postbacks it therefore keeps the
-            ' value from the first load, restored from view state, and not the current row's
+            ' value from the last load, restored from view state, and not the current row's
             ' value. SaveData depends on this to detect concurrent edits.
             If (Not Me.DataSource.GetCheckSumValue Is Nothing AndAlso (CheckSum Is Nothing OrElse CheckSum.Trim() = "")) Then
                 CheckSum = Me.DataSource.GetCheckSumValue().Value
@@ -557,6 +557,8 @@ Public Class BaseContentUnitDefinitionRecordControl
                 ' when an error was flagged. After a failed action the user's posted values stay
                 ' on screen.
                 If Not Me.Page.ErrorOnPage AndAlso (Me.Page.IsPageRefresh OrElse Me.DataChanged OrElse Me.ResetData) Then
+                    ' The reload shows the stored record, so its checksum is taken again.
+                    Me.CheckSum = ""
                     Me.LoadData
                     Me.DataBind
                 End If

@@ -459,6 +459,8 @@ Public Class BaseProjectsRecordControl
                 ' handlers, not during the page load, we got the data late in the page life
                 ' cycle, just before rendering. 
 
+                ' The reload shows the stored record, so its checksum is taken again.
+                Me.CheckSum = ""
                 Me.LoadData()
                 Me.DataBind()
             End If

@@ -147,7 +147,7 @@ Public Class BaseUserRolesRecordControl
             ' Initialize the page-level variable CheckSum with the hash value.
             If DataSource.GetCheckSumValue IsNot Nothing Then
                 ' The checksum is taken only when none is held yet. Rebinding during a postback
-                ' therefore keeps the value from when the record was first shown, and SaveData
+                ' therefore keeps the value from when the record was last shown, and SaveData
                 ' compares against that value. Clearing it after a save lets the next bind pick up
                 ' the checksum of the saved row.
                 If (Me.CheckSum Is Nothing) OrElse _
@@ -509,6 +509,8 @@ Public Class BaseUserRolesRecordControl
             
                 ' If the record was changed we need to refresh the databound fields.
                 If Not Page.ErrorOnPage AndAlso (Page.IsPageRefresh OR Me.DataChanged) Then
+                    ' The reload shows the stored record, so its checksum is taken again.
+                    Me.CheckSum = ""
                     Me.LoadData()
                     Me.DataBind()
                 End If

@@ -54,6 +54,8 @@ Public Class BaseUserRolesTableControlRow
         ' flagged. Otherwise the posted control values are left as the user entered them.
         If Not Me.Page.ErrorOnPage AndAlso (Me.Page.IsPageRefresh OrElse Me.DataChanged OrElse Me.ResetData) Then
             ' Load data from the database
+            ' The reload shows the stored record, so its checksum is taken again.
+            Me.CheckSum = ""
             Me.LoadData()
             ' Populate all filters data
             Me.DataBind()
@@ -226,7 +228,7 @@ Public Class BaseUserRolesTableControlRow
     ' Setting the CheckSum value.
     If Not Me.DataSource.GetCheckSumValue() Is Nothing Then
       ' Only an empty CheckSum is filled, so the value restored from ViewState survives later
-      ' binds. SaveData compares that first value against a fresh read of the record.
+      ' binds. SaveData compares that value against a fresh read of the record.
       If Me.CheckSum Is Nothing OrElse Me.CheckSum.Trim = "" Then
         Me.CheckSum = Me.DataSource.GetCheckSumValue().Value
       End If

@@ -50,6 +50,8 @@ Public Class BaseUsersRecordControl
                 DbUtils.StartTransaction
                 If Not Me.Page.ErrorOnPage AndAlso (Me.Page.IsPageRefresh OrElse Me.DataChanged OrElse Me.ResetData) Then
                     ' Load data from the database
+                    ' The reload shows the stored record, so its checksum is taken again.
+                    Me.CheckSum = ""
                     LoadData()
 
                     DataBind()

@@ -191,8 +191,8 @@ Public Class BaseUserRolesTableControlRow
 
             ' Check for an override of the default checksum value...
             If Not Me.DataSource.GetCheckSumValue() Is Nothing Then
-                ' The checksum is only filled when it is empty. The value taken at first display
-                ' survives later rebinds, so SaveData can find edits made by others in between.
+                ' The checksum is only filled when it is empty. The value taken when the record was
+                ' shown survives later rebinds, so SaveData can find edits made by others in between.
                 If Me.CheckSum Is Nothing OrElse Me.CheckSum.Trim = "" Then
                     Me.CheckSum = Me.DataSource.GetCheckSumValue.Value
                 End If
@@ -218,9 +218,9 @@ Public Class BaseUserRolesTableControlRow
                 ' with a 700Kb string in a single table cell, while Netscape Navigator 7
                 ' will become extremely slow.
                 If s IsNot Nothing Then
-                    ' Encoded text of 100 or more characters is cut to its first 100 characters
+                    ' Encoded text of more than 100 characters is cut to its first 100 characters
                     ' and "..." is added. For example, 250 characters show as 100 plus "...".
-                    ' Shorter text is left as it is.
+                    ' Text of up to 100 characters is left as it is.
                     Dim Index As Integer = 100
                     Dim length As Integer = Len(s)
 
@@ -228,7 +228,7 @@ Public Class BaseUserRolesTableControlRow
                         length = CInt(Index)
                     End If
 
-                    If length = CInt(Index)  Then
+                    If Len(s) > CInt(Index)  Then
                         s = NetUtils.EncodeStringForHtmlDisplay(s.Substring(0, length))
                         s += "..." ' Localization.
                     End If
@@ -331,6 +331,8 @@ Public Class BaseUserRolesTableControlRow
                 ' The row is reloaded only when the page has no error and it is a refresh or data
                 ' was changed or reset. After an error, values posted by the user stay on screen.
                 If Not Me.Page.ErrorOnPage AndAlso (Me.Page.IsPageRefresh OrElse Me.DataChanged OrElse Me.ResetData) Then
+                    ' The reload shows the stored record, so its checksum is taken again.
+                    Me.CheckSum = ""
                     Me.LoadData
                     Me.DataBind
                 End If                                
