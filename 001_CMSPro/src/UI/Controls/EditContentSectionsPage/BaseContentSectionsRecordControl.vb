@@ -480,9 +480,9 @@ Public Class BaseContentSectionsRecordControl
 			' After an error the reload is skipped, so the user's entries stay on the page. Any
 			' exception here becomes a script alert, and the transaction is ended in every case.
 			If Not Me.Page.ErrorOnPage AndAlso (Me.Page.IsPageRefresh OrElse Me.DataChanged OrElse Me.ResetData) Then
-				' Re-load the data and update the web page if necessary.
 				' The reload shows the stored record, so its checksum is taken again.
 				Me.CheckSum = ""
+				' Re-load the data and update the web page if necessary.
 				Me.LoadData()
 				Me.DataBind()
 			End If

@@ -53,9 +53,9 @@ Public Class BaseUserRolesTableControlRow
         ' Data is reloaded only when no error is pending and a refresh, a change or a reset was
         ' flagged. Otherwise the posted control values are left as the user entered them.
         If Not Me.Page.ErrorOnPage AndAlso (Me.Page.IsPageRefresh OrElse Me.DataChanged OrElse Me.ResetData) Then
-            ' Load data from the database
             ' The reload shows the stored record, so its checksum is taken again.
             Me.CheckSum = ""
+            ' Load data from the database
             Me.LoadData()
             ' Populate all filters data
             Me.DataBind()

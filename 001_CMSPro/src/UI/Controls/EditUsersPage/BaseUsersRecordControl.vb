@@ -49,9 +49,9 @@ Public Class BaseUsersRecordControl
 ' prior to its being rendered to the client.
                 DbUtils.StartTransaction
                 If Not Me.Page.ErrorOnPage AndAlso (Me.Page.IsPageRefresh OrElse Me.DataChanged OrElse Me.ResetData) Then
-                    ' Load data from the database
                     ' The reload shows the stored record, so its checksum is taken again.
                     Me.CheckSum = ""
+                    ' Load data from the database
                     LoadData()
 
                     DataBind()
